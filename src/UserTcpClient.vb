@@ -1,0 +1,141 @@
+Imports System.Net.Sockets
+
+Public Class UserTcpClient
+    Public Const LF As Integer = &HA
+    Private UserChatClient As TcpClient
+    Dim PartialStr As String
+    Dim UserChatClientData() As Byte
+    Dim _UserFormation As OwnDefineDataType.UserInformation
+    Public Sub New(ByVal UserFormation As OwnDefineDataType.UserInformation)
+        _UserFormation = UserFormation
+        Dim SendPing As Boolean = False
+        Try
+            Dim SendPingTest As New System.Net.NetworkInformation.Ping
+            ' Connecting is tried only after a successful ping; otherwise nothing is read or sent.
+            If SendPingTest.Send(_UserFormation.PortIP).Status.ToString = "Success" Then
+                SendPing = True
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        If SendPing = True Then
+            UserChatClient = New TcpClient
+            Dim IsConnectServer As Boolean = False
+            Try
+                UserChatClient.Connect(_UserFormation.PortIP, _UserFormation.PortNo)
+                If UserChatClient.Connected = True Then
+                    IsConnectServer = True
+                End If
+            Catch ex As Exception
+
+            End Try
+            If IsConnectServer = True Then
+                ReDim UserChatClientData(0 To UserChatClient.ReceiveBufferSize - 1)
+                MsgBox("^&J^*I--->OK")
+                UserChatClient.GetStream.BeginRead(UserChatClientData, 0, UserChatClient.ReceiveBufferSize, AddressOf ReceiveMessage, Nothing)
+                SendMessage("[Join]" & frmMain.MyInformation.Name & "," & frmMain.MyInformation.PortIP & "[JoinEnd]")
+            End If
+        End If
+    End Sub
+
+    Public Sub SendMessage(ByVal Message As String)
+        Dim ClientBuffer() As Byte
+        Dim UserChatClientStream As NetworkStream
+        Dim ex2 As Exception
+        Message = Message & Chr(10)
+        Try
+            SyncLock UserChatClient.GetStream
+                UserChatClientStream = UserChatClient.GetStream
+            End SyncLock
+            ' UTF-16 little-endian, two bytes per character, so "Hi" plus LF is 6 bytes.
+            ClientBuffer = System.Text.Encoding.Unicode.GetBytes(Message)
+            UserChatClientStream.Write(ClientBuffer, 0, ClientBuffer.Length)
+            UserChatClientStream.Flush()
+        Catch ex As Exception
+            ex2 = ex
+        End Try
+
+    End Sub
+    Public Sub ReceiveMessage(ByVal ar As IAsyncResult)
+        Dim intCount As Integer
+        Dim Str As String
+        Dim intA As Integer
+        Dim pStr As Integer
+        Dim ArrySaveData() As Object
+        Dim err2 As Exception
+        Try
+            SyncLock UserChatClient.GetStream
+                intCount = UserChatClient.GetStream.EndRead(ar)
+            End SyncLock
+            ' Zero bytes means the peer closed; returning without BeginRead ends receiving.
+            If intCount < 1 Then
+                Exit Sub
+            End If
+            intA = 0
+            pStr = 0
+            ' Scanning stops at a pair of zero bytes or once intA passes intCount.
+            While UserChatClientData(intA) <> 0 Or UserChatClientData(intA + 1) <> 0
+                If intA + 1 > intCount Then Exit While
+                If UserChatClientData(intA) = LF Then
+                    Str = PartialStr + System.Text.Encoding.Unicode.GetString(UserChatClientData, pStr, intA - pStr) + vbCrLf
+                    ReDim ArrySaveData(0 To 0)
+                    ArrySaveData(0) = Str
+
+                    ' The read callback runs off the UI thread, so the line is marshalled to the
+                    ' form; Invoke waits until UpdateHistory returns.
+                    frmMain.Invoke(New delUpdateHistory(AddressOf UpdateHistory), ArrySaveData)
+                    pStr = intA + 1
+                End If
+                intA = intA + 1
+            End While
+
+            ' Bytes after the last LF are kept for the next read.
+            If pStr <> 1 Then
+                PartialStr = System.Text.Encoding.Unicode.GetString(UserChatClientData, pStr, intA - pStr)
+            End If
+            ' Every read must start the next one; an exception above skips this and receiving
+            ' stops.
+            UserChatClient.GetStream.BeginRead(UserChatClientData, 0, UserChatClient.ReceiveBufferSize, AddressOf ReceiveMessage, Nothing)
+        Catch ex As Exception
+            err2 = ex
+        End Try
+    End Sub
+    Public Sub UpdateHistory(ByVal str As String)
+        Dim NewComeUserStartIndex As Integer, NewComeUserEndIndex As Integer, NewComeUserLength As Integer
+        Dim LeaveUserStartIndex As Integer, LeaveUserEndIndex As Integer, LeaveUserEndLength As Integer
+        Dim UsersInfoStartIndex As Integer, UsersInfoEndIndex As Integer, UsersInfoLength As Integer
+        Dim UsersInfoList() As String, StrUser As String
+        Try
+
+            If str.StartsWith("[Join]") Then
+                NewComeUserStartIndex = str.IndexOf("[Join]", 0) + "[Join]".Length
+                NewComeUserEndIndex = str.IndexOf("[JoinEnd]", 0)
+                ' "[Join]ab,cd[JoinEnd]" gives start 6, end 11, length 5.
+                NewComeUserLength = NewComeUserEndIndex - NewComeUserStartIndex
+            ElseIf str.StartsWith("[Left]") Then
+                LeaveUserStartIndex = str.IndexOf("[Left]", 0) + "[Left]".Length
+                LeaveUserEndIndex = str.IndexOf("[LeftEnd]", 0)
+                LeaveUserEndLength = LeaveUserEndIndex - LeaveUserStartIndex
+            ElseIf str.StartsWith("[Users]") Then
+                UsersInfoStartIndex = str.IndexOf("[Users]", 0) + "[Users]".Length
+                UsersInfoEndIndex = str.IndexOf("[UsersEnd]", 0)
+                UsersInfoLength = UsersInfoEndIndex - UsersInfoStartIndex
+                ' A missing "[UsersEnd]" makes the length negative; Substring then throws and the
+                ' Catch drops the line.
+                UsersInfoList = str.Substring(UsersInfoStartIndex, UsersInfoLength).Split(",")
+                For Each StrUser In UsersInfoList
+
+                Next
+            ElseIf str.StartsWith("[Talk]") Then
+                ' Searching from index 7 skips the tag's own "]", so "[Talk]x]hi" becomes "hi".
+                ' With no later "]", IndexOf gives -1 and the whole line is kept.
+                str = str.Substring(str.IndexOf("]", 7) + 1)
+
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    Public Delegate Sub delUpdateHistory(ByVal str As String)
+End Class
