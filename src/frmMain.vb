@@ -315,7 +315,7 @@ Public Class frmMain
         Me.开机与系统一起启动ToolStripMenuItem.Checked = ckbAutoStartup.Checked
         Dim FilePath As String = Application.ExecutablePath
         Dim LnkFilePath As String = FilePath.Substring(0, FilePath.LastIndexOf(".")) & ".lnk"
-        Dim AutoRunPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\" & LnkFilePath.Substring(LnkFilePath.LastIndexOf("\") + 1)
+        Dim AutoRunPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\" & Path.GetFileName(LnkFilePath)
         ''启动文件目录
         If ckbAutoStartup.Checked Then
             If File.Exists(AutoRunPath) Then
