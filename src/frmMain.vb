@@ -44,7 +44,6 @@ Public Class frmMain
     Public UserChatBoxDefineList() As Boolean
     Private UserPassWordPath As String = Application.StartupPath & "\Information\Config.dll"
     Private UserInformationFolderPath As String = Application.StartupPath & "\Information"
-    Private Declare Function timeGetTime Lib "winmm.dll" () As Long 'API函数此函数返回从 Windows 启动到现在所经过的毫秒数
     Private FormMovePoint As Point
     Private FormMoveLocation As Point
     Private FormMoveFlag As Boolean = False
@@ -856,7 +855,7 @@ ContinueReceData:
                         SendLength = SendIndexEnd - SendIndexStart
                         SendFileRespondData = (Message.Substring(SendIndexStart, SendLength)).Split(",")
                         SendFileUserClientList(SendFileRespondData(1), SendFileIndexMe).IPAddress = UsersInformationList(SendFileIndexMe).PortIP
-                        SendFileUserClientList(SendFileRespondData(1), SendFileIndexMe).PortNo = 800
+                        SendFileUserClientList(SendFileRespondData(1), SendFileIndexMe).PortNo = SendFileRespondData(0)
                         SendFileUserClientList(SendFileRespondData(1), SendFileIndexMe).SendStartup = True
                     ElseIf Message.Contains("[SendFileStart]") Then
                         Dim SendFileStartData() As String
@@ -864,7 +863,7 @@ ContinueReceData:
                         SendIndexEnd = Message.IndexOf("[SendFileEnd]")
                         SendLength = SendIndexEnd - SendIndexStart
                         SendFileStartData = (Message.Substring(SendIndexStart, SendLength)).Split(",")
-                        Dim FileNameShort As String = SendFileStartData(2).Substring(SendFileStartData(2).LastIndexOf("\") + 1)
+                        Dim FileNameShort As String = Path.GetFileName(SendFileStartData(2))
                         ReceiveFileUserDefineList(SendFileStartData(1), SendFileIndexMe) = True
                         ReceiveFileUserClientList(SendFileStartData(1), SendFileIndexMe) = New frmSendFileListener
                         ReceiveFileUserClientList(SendFileStartData(1), SendFileIndexMe).FileStatusText = "请稍后,正在连接..."
@@ -1480,7 +1479,7 @@ QuitUser:
                     OpenFile.Multiselect = False
                     If OpenFile.ShowDialog = DialogResult.OK Then
                         Dim FilePath As String = OpenFile.FileName
-                        Dim FileName As String = FilePath.Substring(FilePath.LastIndexOf("\") + 1)
+                        Dim FileName As String = Path.GetFileName(FilePath)
                         If FileName = "" Then
                             MsgBox("没有选择文件,不能发送...")
                             Exit Sub

@@ -142,8 +142,6 @@ Public Class frmSendFileClient
         End Try
     End Function
 
-    Private Declare Function timeGetTime Lib "winmm.dll" () As UInteger
-
     Dim FileChunkRead() As Byte
     Const FileChunkSize As Integer = 10000000
     Dim fs As FileStream
