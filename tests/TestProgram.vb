@@ -14,6 +14,8 @@ Public Module TestProgram
     ''' <summary>The button to press on a message box whose text holds the key; others get OK or Yes.</summary>
     Public ReadOnly Replies As New Dictionary(Of String, DialogResult)
     Public ProgramForm As frmMain
+    ''' <summary>The UI thread's context: Control.Invoke under Mono runs on the caller while a handle is remade.</summary>
+    Private UiContext As SynchronizationContext
 
     ''' <summary>
     ''' In the test runner: runs the calling test again in a fresh mono process and fails when it
@@ -89,6 +91,12 @@ Public Module TestProgram
         ProgramForm = OpenForms(Of frmMain)().First()
         ' FormLoad gives the tray icon its picture last.
         WaitUntil(Function() ProgramForm.NotifyIconMe.Icon IsNot Nothing, "the end of FormLoad")
+        Dim Capture As EventHandler = Sub(sender, e)
+                                          If Thread.CurrentThread Is UiThread Then UiContext = SynchronizationContext.Current
+                                      End Sub
+        AddHandler Application.Idle, Capture
+        WaitUntil(Function() UiContext IsNot Nothing, "the UI thread to idle")
+        RemoveHandler Application.Idle, Capture
         Return ProgramForm
     End Function
 
@@ -116,16 +124,18 @@ Public Module TestProgram
     End Function
 
     Public Sub Ui(ByVal Action As Action)
-        ProgramForm.Invoke(Action)
+        UiContext.Send(Sub(State) Action(), Nothing)
     End Sub
 
     Public Function Ui(Of T)(ByVal Read As Func(Of T)) As T
-        Return DirectCast(ProgramForm.Invoke(Read), T)
+        Dim Value As T
+        UiContext.Send(Sub(State) Value = Read(), Nothing)
+        Return Value
     End Function
 
     ''' <summary>For a click that opens a modal dialog: does not wait for it to close.</summary>
     Public Sub UiLater(ByVal Action As Action)
-        ProgramForm.BeginInvoke(Action)
+        UiContext.Post(Sub(State) Action(), Nothing)
     End Sub
 
     Public Sub WaitUntil(ByVal Condition As Func(Of Boolean), ByVal What As String, Optional ByVal Seconds As Integer = 20)
@@ -173,10 +183,10 @@ Public Module TestProgram
                       Return Shown IsNot Nothing
                   End Function, "a " & GetType(T).Name)
         Dim Dialog As T = DirectCast(OwnerField.GetValue(Shown), T)
-        Shown.Invoke(Sub()
-                         FillIn(Dialog)
-                         Shown.DialogResult = DialogResult.OK
-                     End Sub)
+        Ui(Sub()
+               FillIn(Dialog)
+               Shown.DialogResult = DialogResult.OK
+           End Sub)
     End Sub
 
     ''' <summary>Records every message box and tray balloon, and answers the boxes.</summary>
