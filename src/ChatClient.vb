@@ -17,6 +17,7 @@ Public Class ChatClient
     Private PartialStr As String
     Private ListenGetString As String
     Private Data() As Byte
+    Private ListenDecoder As Decoder = Encoding.Unicode.GetDecoder() '一次读到奇数个字节时,解码器保留最后一个字节
 
     Public Sub New(ByVal Client As System.Net.Sockets.TcpClient)
         Me._Client = Client
@@ -57,7 +58,9 @@ Public Class ChatClient
                 Exit Try    '"如果字节个数为0,则跳出！"因为这是一个异步的双向委托调用
             End If
 
-            ListenGetString = ListenGetString + Encoding.Unicode.GetString(Data, 0, bytesRead) 'Unicode 获取字节数组中所有 Unicode 字符解码后构成的 String
+            Dim ReadChars(ListenDecoder.GetCharCount(Data, 0, bytesRead) - 1) As Char
+            ListenDecoder.GetChars(Data, 0, bytesRead, ReadChars, 0)
+            ListenGetString = ListenGetString + New String(ReadChars) 'Unicode 获取字节数组中所有 Unicode 字符解码后构成的 String
 
             Do While (ListenGetString.Contains("[MessageSendStart]") And ListenGetString.Contains("[MessageSendEnd]"))
                 messageStartPos = ListenGetString.IndexOf("[MessageSendStart]", 0)
@@ -88,7 +91,7 @@ Public Class ChatClient
         Try
             
             SyncLock _Client.GetStream
-                Me._Client.GetStream.BeginRead(Data, 0, _Client.ReceiveBufferSize, AddressOf ReceiveMessage, Nothing)
+                Me._Client.GetStream.BeginRead(Data, 0, Data.Length, AddressOf ReceiveMessage, Nothing)
             End SyncLock
             
         Catch

@@ -20,6 +20,7 @@ Public Class frmMain
     Dim _Thread As Thread
     Dim PartialStr As String
     Dim GetChatReceiveString As String
+    Dim ChatReceiveDecoder As System.Text.Decoder = System.Text.Encoding.Unicode.GetDecoder() '一次读到奇数个字节时,解码器保留最后一个字节
 #Region "全局变量"
     Public MyInformation As UserInformation
     Private LocalLestenerAddress As String
@@ -793,7 +794,9 @@ Public Class frmMain
                 bytesRead = UserChatClientList(0).GetStream.EndRead(arChat)
             End SyncLock
             If bytesRead < 1 Then GoTo ContinueReceData
-            GetChatReceiveString = GetChatReceiveString & System.Text.Encoding.Unicode.GetString(UserChatClientData, 0, bytesRead)
+            Dim ReadChars(ChatReceiveDecoder.GetCharCount(UserChatClientData, 0, bytesRead) - 1) As Char
+            ChatReceiveDecoder.GetChars(UserChatClientData, 0, bytesRead, ReadChars, 0)
+            GetChatReceiveString = GetChatReceiveString & New String(ReadChars)
             Dim DataIndexEnd As Integer
             Dim DataIndexStart As Integer
             Dim DataLength As Integer
@@ -811,7 +814,7 @@ Public Class frmMain
 ContinueReceData:
         Try
             SyncLock UserChatClientList(0).GetStream
-                UserChatClientList(0).GetStream.BeginRead(UserChatClientData, 0, UserChatClientList(0).ReceiveBufferSize, AddressOf ChatReceiveMessage, Nothing) '继续接收
+                UserChatClientList(0).GetStream.BeginRead(UserChatClientData, 0, UserChatClientData.Length, AddressOf ChatReceiveMessage, Nothing) '继续接收
             End SyncLock
         Catch ex As Exception
         End Try

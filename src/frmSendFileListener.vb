@@ -227,7 +227,7 @@ Public Class frmSendFileListener
             SpendTime = Now.Second
             Do
                 Try
-                    BytesRead = TcpStream.Read(Buf, 0, FileTcpClient.ReceiveBufferSize)
+                    BytesRead = TcpStream.Read(Buf, 0, Buf.Length)
                     If BytesRead > 0 Then
                         FileStreamsize.Write(Buf, 0, BytesRead)
                         TotalBytes += BytesRead

@@ -189,6 +189,23 @@ Public Module TestProgram
            End Sub)
     End Sub
 
+    ''' <summary>Runs xdotool: a real pointer, for code that reads MousePosition or wants a click.</summary>
+    Public Sub XDoTool(ByVal Arguments As String)
+        Using Tool As Process = Process.Start(New ProcessStartInfo("xdotool", Arguments) With {.UseShellExecute = False})
+            Tool.WaitForExit()
+        End Using
+    End Sub
+
+    ''' <summary>The screen point of a spot in a control, its middle unless given.</summary>
+    Public Function ScreenPoint(ByVal Target As Control, Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Point
+        Return Ui(Function() Target.PointToScreen(New Point(If(X < 0, Target.Width \ 2, X), If(Y < 0, Target.Height \ 2, Y))))
+    End Function
+
+    Public Sub Click(ByVal Target As Control, Optional ByVal Times As Integer = 1)
+        Dim Spot As Point = ScreenPoint(Target)
+        XDoTool(String.Format("mousemove {0} {1} click --repeat {2} --delay 100 1", Spot.X, Spot.Y, Times))
+    End Sub
+
     ''' <summary>Records every message box and tray balloon, and answers the boxes.</summary>
     Private Sub AnswerDialogs()
         Dim Seen As New HashSet(Of Form)
