@@ -317,12 +317,12 @@ Public Class frmChat
         Dim IceCaptureForm As New CSharpWin.CaptureImageTool
         If IceCaptureForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Application.DoEvents()
-            Dim SaveFileCapturePath As String = CurrentDirectoryPath & "\Temp"
+            Dim SaveFileCapturePath As String = System.IO.Path.Combine(CurrentDirectoryPath, "Temp")
             If My.Computer.FileSystem.DirectoryExists(SaveFileCapturePath) = False Then
                 My.Computer.FileSystem.CreateDirectory(SaveFileCapturePath)
             End If
             ' Every capture overwrites the same Temp\CaptureTemp.jpg.
-            SaveFileCapturePath &= "\CaptureTemp.jpg"
+            SaveFileCapturePath = System.IO.Path.Combine(SaveFileCapturePath, "CaptureTemp.jpg")
             IceCaptureForm.Image.Save(SaveFileCapturePath, System.Drawing.Imaging.ImageFormat.Jpeg)
             rtxtSend.InsertImageUseImageOle(SaveFileCapturePath)
             rtxtSend.Select(rtxtSend.Text.Length, 0)

@@ -57,7 +57,7 @@ Public Class frmExpressionPanel
                 ImageList(PageImageCount).BackColor = Color.White
                 AddHandler ImageList(PageImageCount).MouseClick, AddressOf PictureMouse_Click
                 '表情图像文件的路径
-                Dim UserFacePath As String = FilePath & "\ExpressionImage\" & PageImageCount.ToString & ".gif"
+                Dim UserFacePath As String = System.IO.Path.Combine(FilePath, "ExpressionImage", PageImageCount.ToString & ".gif")
                 If System.IO.File.Exists(UserFacePath) = True Then
                     ImageList(PageImageCount).Image = Image.FromFile(UserFacePath)
                 Else

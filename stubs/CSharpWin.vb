@@ -15,7 +15,7 @@ Namespace Global.CSharpWin
         ''' Puts the picture of the image file at the caret, as RTF \pict data.
         ''' </summary>
         Public Sub InsertImageUseImageOle(ByVal path As String)
-            Using Picture As Image = Image.FromFile(path), PngStream As New MemoryStream()
+            Using PictureFile As FileStream = File.OpenRead(path), Picture As Image = Image.FromStream(PictureFile), PngStream As New MemoryStream()
                 Picture.Save(PngStream, ImageFormat.Png)
                 Dim PictHex As String = BitConverter.ToString(PngStream.ToArray()).Replace("-", "")
                 Me.SelectedRtf = "{\rtf1{\pict\pngblip\picw" & Picture.Width & "\pich" & Picture.Height & _
@@ -60,9 +60,9 @@ Namespace Global.CSharpWin
         End Sub
 
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
-            If e.Button = MouseButtons.Right Then
+            If (e.Button And MouseButtons.Right) = MouseButtons.Right Then
                 DialogResult = DialogResult.Cancel
-            ElseIf e.Button = MouseButtons.Left Then
+            ElseIf (e.Button And MouseButtons.Left) = MouseButtons.Left Then
                 StartPoint = e.Location
                 Selection = New Rectangle(e.Location, Size.Empty)
                 Selecting = True
@@ -78,7 +78,7 @@ Namespace Global.CSharpWin
         End Sub
 
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
-            If Selecting AndAlso e.Button = MouseButtons.Left Then
+            If Selecting Then
                 Selecting = False
                 OnMouseMove(e)
                 Selection.Intersect(New Rectangle(Point.Empty, ScreenImage.Size))

@@ -146,7 +146,8 @@ Public Module TestProgram
             Catch ex As Exception
                 ' Not there yet.
             End Try
-            If Date.Now > Deadline Then Assert.True(False, "gave up waiting for " & What & "; messages: " & String.Join(" | ", SeenMessages()))
+            If Date.Now > Deadline Then Assert.True(False, "gave up waiting for " & What & "; messages: " & String.Join(" | ", SeenMessages()) &
+                                                    "; windows: " & String.Join(" | ", OpenForms(Of Form)().Select(Function(F) F.GetType().Name & " " & F.Text)))
             Thread.Sleep(50)
         Loop
     End Sub
