@@ -95,11 +95,15 @@ Public Class Peer
         Write(Frame(Matter))
     End Sub
 
-    ''' <summary>Signs the program in from 127.0.0.2 scanning this peer's subnet and answers its [UserJoin].</summary>
+    ''' <summary>
+    ''' Signs the program in from 127.0.0.2 without a scan, then joins it as a copy that signs in
+    ''' later does: [UserJoin], answered with [UserJoinOk].
+    ''' </summary>
     Public Sub JoinProgram()
-        SignIn("甲", "127.0.0.2", Address)
-        WaitForFrame("[UserJoin]")
-        Send("[UserJoinOk]")
+        SignIn("甲", "127.0.0.2")
+        WaitForMessage("搜索用户完毕")
+        Send("[UserJoin]")
+        WaitForFrame("[UserJoinOk]")
         WaitForBalloon(Name & "_用户已上线")
     End Sub
 

@@ -23,4 +23,149 @@ Public Class StartTests
         WaitForBalloon("软件已启动")
         Assert.Empty(SeenMessages())
     End Sub
+
+    ''' <summary>
+    ''' Starts a copy from this folder through a copy of the runtime named FennoZo: Mono lists
+    ''' another process under its runtime's file name, and CheckPrecess looks for FennoZo.
+    ''' </summary>
+    Private Shared Function StartCopy() As Process
+        Dim Runtime As String = StartupFile("FennoZo")
+        If Not File.Exists(Runtime) Then Process.Start("cp", "/usr/bin/mono-sgen """ & Runtime & """").WaitForExit()
+        Dim Copy As Process = Process.Start(New ProcessStartInfo(Runtime, """" & StartupFile("FennoZo.exe") & """") With
+                                            {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        WaitUntil(Function() Process.GetProcessesByName("FennoZo").Any(Function(Running) Running.Id = Copy.Id), "a FennoZo process")
+        Return Copy
+    End Function
+
+    ''' <summary>Clicks that button of the copy's Yes/No box 警告.</summary>
+    Private Shared Sub AnswerWarning(ByVal Button As String)
+        WaitUntil(Function()
+                      Using Search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --name ^" & Button & "$") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                          Return Search.StandardOutput.ReadToEnd().Trim() <> ""
+                      End Using
+                  End Function, "the box 警告")
+        XDoTool("search --name ^" & Button & "$ mousemove --window %1 10 10 click 1")
+    End Sub
+
+    <Fact>
+    Public Sub SecondCopyAsksAndEndsOneOfTwo()
+        If RunsInOwnProcess() Then Return
+        Dim Copies As New List(Of Process)
+        Try
+            Copies.Add(StartCopy())
+            Thread.Sleep(3000)
+            Copies.Add(StartCopy())
+            ' Yes: the copy started before goes.
+            AnswerWarning("Yes")
+            Assert.True(Copies(0).WaitForExit(10000))
+            Copies.Add(StartCopy())
+            ' No: the copy started last goes.
+            AnswerWarning("No")
+            Assert.True(Copies(2).WaitForExit(10000))
+            Assert.False(Copies(1).HasExited)
+        Finally
+            For Each Copy As Process In Copies.Where(Function(Running) Not Running.HasExited)
+                Copy.Kill()
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CloseHidesMainWindowToTray()
+        If RunsInOwnProcess() Then Return
+        Dim Main As frmMain = StartProgram()
+        Ui(Sub() Main.Close())
+        Assert.Equal({False, False, False}, Ui(Function() {Main.Visible, Main.ShowInTaskbar, Main.IsDisposed}))
+        WaitForBalloon("软件已最小化")
+        Assert.Equal("双击我可显示主窗口", Main.NotifyIconMe.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsButtonShowsItsMessage()
+        If RunsInOwnProcess() Then Return
+        Dim Main As frmMain = StartProgram()
+        Ui(Sub() Main.btnFigSetting.PerformClick())
+        WaitForMessage("功能完善中,请继续关注,谢谢你的支持^_^")
+    End Sub
+
+    <Fact>
+    Public Sub TrayMenuAboutHelpSettingsShowAndQuit()
+        If RunsInOwnProcess() Then Return
+        Using Other As New Peer("乙", "127.0.0.3")
+            Dim Main As frmMain = StartProgram()
+            UiLater(Sub() Main.关于本软件ToolStripMenuItem.PerformClick())
+            WaitUntil(Function() OpenForms(Of frmAbout)().Any(Function(About) About.Visible), "the about box")
+            Dim AboutBox As frmAbout = OpenForms(Of frmAbout)().First()
+            Assert.Equal("LanChat V1.0", Ui(Function() AboutBox.lblName.Text))
+            Ui(Sub() AboutBox.btnOK.PerformClick())
+            WaitUntil(Function() Not AboutBox.Visible, "the about box to close")
+            Ui(Sub() Main.帮助ToolStripMenuItem.PerformClick())
+            WaitForMessage("相关软件的使用问题")
+            Ui(Sub() Main.开机与系统一起启动ToolStripMenuItem.PerformClick())
+            Assert.False(Ui(Function() Main.ckbAutoStartup.Checked))
+            Assert.Contains("[MainFormConfig_Start]False;False;False;127.0.0.", ReadProgramFile("ConfigLib.dll"))
+            Ui(Sub() Main.Close())
+            Ui(Sub() Main.显示主窗口ToolStripMenuItem.PerformClick())
+            Assert.True(Ui(Function() Main.Visible AndAlso Main.ShowInTaskbar))
+            WaitForBalloon("主窗口已显示")
+            Other.JoinProgram()
+            ' 退出程序 asks first; No keeps the program.
+            Replies("确定要退出本软件?") = DialogResult.No
+            Ui(Sub() Main.退出程序ToolStripMenuItem.PerformClick())
+            Assert.True(Ui(Function() Main.Visible))
+            Replies("确定要退出本软件?") = DialogResult.Yes
+            UiLater(Sub() Main.退出程序ToolStripMenuItem.PerformClick())
+            Assert.Contains("[UserSendStart]甲,127.0.0.2[UserSendEnd]", Other.WaitForFrame("[UserLeft]"))
+            WaitUntil(Function() Main.IsDisposed, "the program's end")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutoStartShortcutAndHiddenAutoSignIn()
+        If RunsInOwnProcess() Then Return
+        WriteProgramFile("ConfigLib.dll", "[MainFormConfig_Start]False;True;True;127.0.0.2;;;;[MainFormConfig_End]")
+        WriteProgramFile("Information/Config.dll", "甲;/\1qwasecret")
+        ' Mono has no Startup folder (""), so the shortcut goes to the root folder.
+        Dim Shortcut As String = "/" & Path.GetFileNameWithoutExtension(Application.ExecutablePath) & ".lnk"
+        Dim Main As frmMain = StartProgram()
+        Assert.Equal({"False", "True", "甲"}, Ui(Function() {Main.Visible.ToString(), Main.ckbShowForm.Checked.ToString(), Main.UserChatBoxList(0).LabelText}))
+        Using Client As New Net.Sockets.TcpClient("127.0.0.2", 888)
+            Assert.True(Client.Connected)
+        End Using
+        Assert.False(File.Exists(Shortcut))
+        Ui(Sub() Main.ckbAutoStartup.Checked = True)
+        Assert.Contains("TargetPath=" & Application.ExecutablePath, File.ReadAllText(Shortcut))
+        Ui(Sub() Main.ckbAutoStartup.Checked = False)
+        Assert.False(File.Exists(Shortcut))
+        Assert.DoesNotContain("设置自启动失败", SeenMessages())
+    End Sub
+
+    <Fact>
+    Public Sub MainWindowDragsAndLongListScrolls()
+        If RunsInOwnProcess() Then Return
+        Using Other As New Peer("乙", "127.0.0.3")
+            Dim Main As frmMain = StartProgram()
+            Dim Home As Point = Ui(Function() Main.Location)
+            Dim Spot As Point = ScreenPoint(Main, 6, 6)
+            XDoTool(String.Format("mousemove {0} {1} mousedown 1 mousemove {2} {3} mousemove {4} {5} mouseup 1", Spot.X, Spot.Y, Spot.X + 10, Spot.Y + 10, Spot.X + 30, Spot.Y + 20))
+            WaitUntil(Function() Ui(Function() Main.Location) = New Point(Home.X + 30, Home.Y + 20), "the dragged window")
+            Other.JoinProgram()
+            For Number As Integer = 10 To 25
+                Dim More As New Peer("用户" & Number, "127.0.0." & Number)
+                More.Send("[UserJoinOk]")
+                More.Dispose()
+            Next
+            WaitUntil(Function() Ui(Function() Main.PanelUserList.Controls.Count = 18 AndAlso Main.VScrollBar.Visible), "a list longer than the window")
+            Ui(Sub() Main.Focus())
+            Dim Wheel As Point = ScreenPoint(Main, 6, 6)
+            XDoTool(String.Format("mousemove {0} {1} click 5", Wheel.X, Wheel.Y))
+            WaitUntil(Function() Ui(Function() Main.PanelUserList.Top) = -25, "the list a wheel step down")
+            XDoTool("click 4")
+            WaitUntil(Function() Ui(Function() Main.PanelUserList.Top) = 0, "the list a wheel step up")
+            ' Mono raises Scroll more than once a click: the list moves down in steps of 25.
+            Dim Arrow As Point = ScreenPoint(Main.VScrollBar, -1, Ui(Function() Main.VScrollBar.Height) - 5)
+            XDoTool(String.Format("mousemove {0} {1} click 1", Arrow.X, Arrow.Y))
+            WaitUntil(Function() Ui(Function() Main.PanelUserList.Top < 0 AndAlso Main.PanelUserList.Top Mod 25 = 0), "the list moved by the scroll bar")
+        End Using
+    End Sub
 End Class
