@@ -63,6 +63,11 @@ Public Module TestProgram
         Do Until Run.HasExited OrElse Date.Now > Deadline OrElse Result(Output).Contains("Total: ")
             Thread.Sleep(100)
         Loop
+        If Date.Now > Deadline Then
+            ' Hung: Mono prints every thread's stack on SIGQUIT.
+            Process.Start("kill", "-QUIT " & Run.Id).WaitForExit()
+            Thread.Sleep(2000)
+        End If
         If Not Run.HasExited Then Run.Kill()
         Return Result(Output)
     End Function
@@ -217,29 +222,41 @@ Public Module TestProgram
         XDoTool(String.Format("mousemove {0} {1} click --repeat {2} --delay 100 1", Spot.X, Spot.Y, Times))
     End Sub
 
-    ''' <summary>Records every message box and tray balloon, and answers the boxes.</summary>
+    ''' <summary>
+    ''' Records every message box and tray balloon, and answers the boxes; a box still open a
+    ''' second after its answer is answered again.
+    ''' </summary>
     Private Sub AnswerDialogs()
-        Dim Seen As New HashSet(Of Form)
+        Dim Texts As New Dictionary(Of Form, String)
+        Dim Answered As New Dictionary(Of Form, Date)
         Do
             For Each Box As Form In OpenForms(Of Form)()
-                If Seen.Contains(Box) Then Continue For
                 Select Case Box.GetType().Name
                     Case "MessageBoxForm"
-                        Seen.Add(Box)
-                        Dim Text As String = CStr(Field(Box, "msgbox_text"))
-                        SyncLock Messages
-                            Messages.Add(Text)
-                        End SyncLock
+                        If Not Texts.ContainsKey(Box) Then
+                            Texts(Box) = CStr(Field(Box, "msgbox_text"))
+                            SyncLock Messages
+                                Messages.Add(Texts(Box))
+                            End SyncLock
+                        End If
+                        If Answered.ContainsKey(Box) AndAlso Date.Now < Answered(Box).AddSeconds(1) Then Continue For
+                        Answered(Box) = Date.Now
                         Dim Reply As DialogResult = If(TryCast(Box.AcceptButton, Button)?.Text = "Yes", DialogResult.Yes, DialogResult.OK)
                         For Each Rule As KeyValuePair(Of String, DialogResult) In Replies.ToArray()
-                            If Text.Contains(Rule.Key) Then Reply = Rule.Value
+                            If Texts(Box).Contains(Rule.Key) Then Reply = Rule.Value
                         Next
-                        Box.BeginInvoke(Sub() Box.DialogResult = Reply)
+                        Try
+                            Box.BeginInvoke(Sub() Box.DialogResult = Reply)
+                        Catch ex As Exception
+                            ' Closed meanwhile.
+                        End Try
                     Case "BalloonWindow"
-                        Seen.Add(Box)
-                        SyncLock Balloons
-                            Balloons.Add(Field(Box, "title") & ":" & Field(Box, "text"))
-                        End SyncLock
+                        If Not Texts.ContainsKey(Box) Then
+                            Texts(Box) = Field(Box, "title") & ":" & Field(Box, "text")
+                            SyncLock Balloons
+                                Balloons.Add(Texts(Box))
+                            End SyncLock
+                        End If
                 End Select
             Next
             Thread.Sleep(50)
