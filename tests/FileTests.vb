@@ -72,7 +72,7 @@ Public Class FileTests
                     Assert.Equal(Text, File.ReadAllText(Path.Combine(Folder, Name)))
                     Return Offer
                 End Function
-            Dim First As frmSendFileListener = Receive(0, "notes.txt", "first file" & vbLf & "of two" & vbLf)
+            Dim First As frmSendFileListener = Receive(0, "notes.txt", String.Concat(Enumerable.Repeat("a first file of 1 MB" & vbLf, 50000)))
             Receive(1, "more notes.txt", "second file, before the first is done")
             Ui(Sub() First.btnCancel.PerformClick())
             Assert.True(First.IsDisposed)
