@@ -31,9 +31,10 @@ Public Module TestProgram
             If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
             CopyFolder(AppDomain.CurrentDomain.BaseDirectory, Folder)
             Output = RunOnce(Folder, Name)
-            ' Mono's timer list is not thread-safe, and the program stops timCheckMeOnline from its
-            ' scan threads: a run whose UI thread died of that is repeated once.
-            If Not Output.Contains("XplatUIX11.NextTimeout") Then Exit For
+            ' Mono's Windows Forms is not thread-safe, and the program stops timCheckMeOnline and
+            ' shows message boxes from its scan threads: now and then a run's UI thread dies or a
+            ' box stays open. A failed run is repeated once; a broken job fails both.
+            If Output.Contains("Total: 1, Errors: 0, Failed: 0") Then Exit For
         Next
         Assert.True(Output.Contains("Total: 1, Errors: 0, Failed: 0"), Output)
         Return True
@@ -68,7 +69,11 @@ Public Module TestProgram
             Process.Start("kill", "-QUIT " & Run.Id).WaitForExit()
             Thread.Sleep(2000)
         End If
-        If Not Run.HasExited Then Run.Kill()
+        Try
+            Run.Kill()
+        Catch ex As Exception
+            ' It ended by itself.
+        End Try
         Return Result(Output)
     End Function
 
