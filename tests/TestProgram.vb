@@ -120,12 +120,12 @@ Public Module TestProgram
         Return ProgramForm
     End Function
 
-    ''' <summary>Signs in as a user of that name and address, scanning the given subnets.</summary>
-    Public Sub SignIn(ByVal UserName As String, ByVal Address As String, ParamArray Subnets() As String)
+    ''' <summary>Signs in as a user of that name and address, scanning the given subnet (none if empty).</summary>
+    Public Sub SignIn(ByVal UserName As String, ByVal Address As String, Optional ByVal Subnet As String = "")
         Ui(Sub()
                ProgramForm.cmbMyNetWorkList.SelectedItem = Address
-               ProgramForm.txtUserNetWork1.Text = If(Subnets.Length > 0, Subnets(0), "")
-               ProgramForm.txtUserNetWork2.Text = If(Subnets.Length > 1, Subnets(1), "")
+               ProgramForm.txtUserNetWork1.Text = Subnet
+               ProgramForm.txtUserNetWork2.Text = ""
                ProgramForm.txtUserNetWork3.Text = ""
                ProgramForm.cmbMyNameList.Text = UserName
                ProgramForm.txtPassWord.Text = "secret"
