@@ -8,7 +8,7 @@ Public Class ChatTests
         Return OpenForms(Of frmChat)().First(Function(Chat) Chat.Visible AndAlso Chat.Text = UserName)
     End Function
 
-    Private Shared Function OpenChatWithPeer(ByVal Other As Peer) As frmChat
+    Public Shared Function OpenChatWithPeer(ByVal Other As Peer) As frmChat
         Dim Main As frmMain = StartProgram()
         Other.JoinProgram()
         Return OpenChat(Main, Other.Name)

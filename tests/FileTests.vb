@@ -19,9 +19,7 @@ Public Class FileTests
     Public Sub SentFileArrivesWholeOnThePortTheAnswerNames()
         If RunsInOwnProcess() Then Return
         Using Other As New Peer("乙", "127.0.0.3")
-            Dim Main As frmMain = StartProgram()
-            Other.JoinProgram()
-            Dim Chat As frmChat = ChatTests.OpenChat(Main, "乙")
+            Dim Chat As frmChat = ChatTests.OpenChatWithPeer(Other)
             Dim Source As String = StartupFile("send me.txt")
             File.WriteAllText(Source, "line 1" & vbLf & "line 2" & vbLf & "line 3")
             UiLater(Sub() Chat.btnSendFile.PerformClick())
