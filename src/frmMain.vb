@@ -58,6 +58,7 @@ Public Class frmMain
     Dim LestenerData() As Byte
     Dim ClientListener As TcpListener
     Dim MeIsClosed As Boolean = False 'MeIsClosed表示用户是否已经关闭窗体
+    Dim MeIsLoaded As Boolean = False 'MeIsLoaded表示窗体是否已经载入过,Mono重建窗体句柄时会再次引发Load
 #End Region
 
     Public Shared TestCount As Integer = 0
@@ -214,8 +215,8 @@ Public Class frmMain
                 Exit Sub
             End If
             e.Cancel = True
-            Me.Hide()
             Me.ShowInTaskbar = False
+            Me.Hide()
             Me.FormShowNotifyFlag = True
             Me.NotifyIconMe.Icon = My.Resources.IceOnLine_ico
             Me.NotifyIconMe.ShowBalloonTip(3000, "提醒你", "软件已最小化,双击本图标可再次显示主窗口,要彻底退出软件请右键菜单点退出", ToolTipIcon.None)
@@ -645,6 +646,8 @@ Public Class frmMain
         End Try
     End Sub
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        If MeIsLoaded Then Exit Sub
+        MeIsLoaded = True
         Try
             Me.CheckPrecess()
             FormLoad()

@@ -1,6 +1,6 @@
 ''' <summary>Jobs 4 and 13, and the frames that ChatClient and ChatReceiveMessage cut out of a stream.</summary>
 Public Class PeerTests
-    Private Shared Function ListedUsers(ByVal Main As frmMain) As String()
+    Public Shared Function ListedUsers(ByVal Main As frmMain) As String()
         Return Ui(Function() Main.PanelUserList.Controls.OfType(Of UserInformationBox)().Select(Function(Box) Box.LabelText).ToArray())
     End Function
 

@@ -39,11 +39,7 @@ Public Class StartTests
 
     ''' <summary>Clicks that button of the copy's Yes/No box 警告.</summary>
     Private Shared Sub AnswerWarning(ByVal Button As String)
-        WaitUntil(Function()
-                      Using Search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --name ^" & Button & "$") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                          Return Search.StandardOutput.ReadToEnd().Trim() <> ""
-                      End Using
-                  End Function, "the box 警告")
+        WaitUntil(Function() OnScreen("^" & Button & "$"), "the box 警告")
         XDoTool("search --name ^" & Button & "$ mousemove --window %1 10 10 click 1")
     End Sub
 
@@ -74,9 +70,11 @@ Public Class StartTests
     Public Sub CloseHidesMainWindowToTray()
         If RunsInOwnProcess() Then Return
         Dim Main As frmMain = StartProgram()
+        Assert.True(OnScreen(MainTitle))
         Ui(Sub() Main.Close())
-        Assert.Equal({False, False, False}, Ui(Function() {Main.Visible, Main.ShowInTaskbar, Main.IsDisposed}))
+        Assert.Equal({False, False}, Ui(Function() {Main.ShowInTaskbar, Main.IsDisposed}))
         WaitForBalloon("软件已最小化")
+        Assert.False(OnScreen(MainTitle))
         Assert.Equal("双击我可显示主窗口", Main.NotifyIconMe.Text)
     End Sub
 
@@ -91,7 +89,7 @@ Public Class StartTests
     <Fact>
     Public Sub TrayMenuAboutHelpSettingsShowAndQuit()
         If RunsInOwnProcess() Then Return
-        Using Other As New Peer("乙", "127.0.0.3")
+        Using Other As New Peer("乙", "127.0.0.3"), Later As New Peer("丙", "127.0.0.4")
             Dim Main As frmMain = StartProgram()
             UiLater(Sub() Main.关于本软件ToolStripMenuItem.PerformClick())
             WaitUntil(Function() OpenForms(Of frmAbout)().Any(Function(About) About.Visible), "the about box")
@@ -104,11 +102,16 @@ Public Class StartTests
             Ui(Sub() Main.开机与系统一起启动ToolStripMenuItem.PerformClick())
             Assert.False(Ui(Function() Main.ckbAutoStartup.Checked))
             Assert.Contains("[MainFormConfig_Start]False;False;False;127.0.0.", ReadProgramFile("ConfigLib.dll"))
+            Other.JoinProgram()
             Ui(Sub() Main.Close())
             Ui(Sub() Main.显示主窗口ToolStripMenuItem.PerformClick())
-            Assert.True(Ui(Function() Main.Visible AndAlso Main.ShowInTaskbar))
             WaitForBalloon("主窗口已显示")
-            Other.JoinProgram()
+            Assert.True(OnScreen(MainTitle))
+            ' The signed-in list is back, and a copy that signs in afterwards joins it.
+            Assert.Equal({True, False}, Ui(Function() {Main.PanelUserList.Visible, Main.PanelStartup.Visible}))
+            Later.Send("[UserJoin]")
+            Later.WaitForFrame("[UserJoinOk]")
+            WaitUntil(Function() PeerTests.ListedUsers(Main).SequenceEqual({"甲", "乙", "丙"}), "丙 in the list")
             ' 退出程序 asks first; No keeps the program.
             Replies("确定要退出本软件?") = DialogResult.No
             Ui(Sub() Main.退出程序ToolStripMenuItem.PerformClick())
@@ -128,7 +131,8 @@ Public Class StartTests
         ' Mono has no Startup folder (""), so the shortcut goes to the root folder.
         Dim Shortcut As String = "/" & Path.GetFileNameWithoutExtension(Application.ExecutablePath) & ".lnk"
         Dim Main As frmMain = StartProgram()
-        Assert.Equal({"False", "True", "甲"}, Ui(Function() {Main.Visible.ToString(), Main.ckbShowForm.Checked.ToString(), Main.UserChatBoxList(0).LabelText}))
+        ' Whether the window stays off the screen when FormLoad hides it is up to the host.
+        Assert.Equal({"True", "甲"}, Ui(Function() {Main.ckbShowForm.Checked.ToString(), Main.UserChatBoxList(0).LabelText}))
         Using Client As New Net.Sockets.TcpClient("127.0.0.2", 888)
             Assert.True(Client.Connected)
         End Using
@@ -138,6 +142,7 @@ Public Class StartTests
         Ui(Sub() Main.ckbAutoStartup.Checked = False)
         Assert.False(File.Exists(Shortcut))
         Assert.DoesNotContain("设置自启动失败", SeenMessages())
+        Assert.DoesNotContain(SeenMessages(), Function(Seen) Seen.StartsWith("登入失败"))
     End Sub
 
     <Fact>

@@ -210,6 +210,15 @@ Public Module TestProgram
            End Sub)
     End Sub
 
+    Public Const MainTitle As String = "^LanChat V1\.0$"
+
+    ''' <summary>Whether a window of that name is mapped on the screen, as xdotool sees it.</summary>
+    Public Function OnScreen(ByVal Name As String) As Boolean
+        Using Search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name """ & Name & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return Search.StandardOutput.ReadToEnd().Trim() <> ""
+        End Using
+    End Function
+
     ''' <summary>Runs xdotool: a real pointer, for code that reads MousePosition or wants a click.</summary>
     Public Sub XDoTool(ByVal Arguments As String)
         Using Tool As Process = Process.Start(New ProcessStartInfo("xdotool", Arguments) With {.UseShellExecute = False})
