@@ -1678,6 +1678,7 @@ QuitUser:
             End Try
         Next i
         cmsNotifyIcon.Visible = False
+        NotifyIconMe.Visible = False
         Close()
     End Sub
     Private Sub NotifyIconMe_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NotifyIconMe.DoubleClick

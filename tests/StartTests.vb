@@ -120,6 +120,8 @@ Public Class StartTests
             UiLater(Sub() Main.退出程序ToolStripMenuItem.PerformClick())
             Assert.Contains("[UserSendStart]甲,127.0.0.2[UserSendEnd]", Other.WaitForFrame("[UserLeft]"))
             WaitUntil(Function() Main.IsDisposed, "the program's end")
+            ' The icon leaves the tray while the message loop runs: at exit Mono's finalizer waits for it.
+            Assert.False(Main.NotifyIconMe.Visible)
         End Using
     End Sub
 
