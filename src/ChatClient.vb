@@ -55,7 +55,7 @@ Public Class ChatClient
                     ChatClient.AllClients.Remove(_ClientIP)
                     _Client.Close()
                 End If
-                Exit Try    '"如果字节个数为0,则跳出！"因为这是一个异步的双向委托调用
+                Exit Sub    '"如果字节个数为0,则跳出！"对方已断开,不再开始新的读取
             End If
 
             Dim ReadChars(ListenDecoder.GetCharCount(Data, 0, bytesRead) - 1) As Char
@@ -67,7 +67,7 @@ Public Class ChatClient
                 messageEndPos = ListenGetString.IndexOf("[MessageSendEnd]", 0) + "[MessageSendEnd]".Length
                 messageLen = messageEndPos - messageStartPos
                 getOneMessage = ListenGetString.Substring(messageStartPos, messageLen)
-                ListenGetString = ListenGetString.Substring(messageEndPos, ListenGetString.Length - messageLen)
+                ListenGetString = ListenGetString.Substring(messageEndPos, ListenGetString.Length - messageEndPos)
                 If getOneMessage.Contains("[JoinMySelf]") Then
                     messageStartPos = getOneMessage.IndexOf("[UserSendStart]", 0) + "[UserSendStart]".Length
                     messageEndPos = getOneMessage.IndexOf("[UserSendEnd]", 0)

@@ -68,31 +68,34 @@ Public Class UserTcpClient
             SyncLock UserChatClient.GetStream
                 intCount = UserChatClient.GetStream.EndRead(ar)
             End SyncLock
-            ' Zero bytes means the peer closed; returning without BeginRead ends receiving.
+            ' Zero bytes means the peer closed; the connection is closed and, without BeginRead,
+            ' receiving ends.
             If intCount < 1 Then
+                UserChatClient.Close()
                 Exit Sub
             End If
             intA = 0
             pStr = 0
-            ' Scanning stops at a pair of zero bytes or once intA passes intCount.
-            While UserChatClientData(intA) <> 0 Or UserChatClientData(intA + 1) <> 0
-                If intA + 1 > intCount Then Exit While
-                If UserChatClientData(intA) = LF Then
+            ' Scanning goes a UTF-16 character (two bytes) at a time and stops at a pair of zero
+            ' bytes or at the end of the bytes read.
+            While intA + 1 < intCount AndAlso (UserChatClientData(intA) <> 0 Or UserChatClientData(intA + 1) <> 0)
+                If UserChatClientData(intA) = LF And UserChatClientData(intA + 1) = 0 Then
                     Str = PartialStr + System.Text.Encoding.Unicode.GetString(UserChatClientData, pStr, intA - pStr) + vbCrLf
+                    PartialStr = ""
                     ReDim ArrySaveData(0 To 0)
                     ArrySaveData(0) = Str
 
                     ' The read callback runs off the UI thread, so the line is marshalled to the
                     ' form; Invoke waits until UpdateHistory returns.
                     frmMain.Invoke(New delUpdateHistory(AddressOf UpdateHistory), ArrySaveData)
-                    pStr = intA + 1
+                    pStr = intA + 2
                 End If
-                intA = intA + 1
+                intA = intA + 2
             End While
 
             ' Bytes after the last LF are kept for the next read.
-            If pStr <> 1 Then
-                PartialStr = System.Text.Encoding.Unicode.GetString(UserChatClientData, pStr, intA - pStr)
+            If pStr < intA Then
+                PartialStr = PartialStr + System.Text.Encoding.Unicode.GetString(UserChatClientData, pStr, intA - pStr)
             End If
             ' Every read must start the next one; an exception above skips this and receiving
             ' stops.

@@ -108,6 +108,7 @@ Public Class frmMain
                 Else
                     If LestenerData(CheckIndexMax) = LF Then
                         ReceiveLine = PartialStr & System.Text.Encoding.Unicode.GetString(LestenerData, CheckIndexMin, CheckIndexMax - CheckIndexMin)
+                        PartialStr = "" '上次剩下的半行只接在这一行前面
                         Me.Invoke(New delMessageReceiveDispose(AddressOf MessageReceiveDispose), ReceiveLine) '显示一行信息
                         CheckIndexMin = CheckIndexMax + 1 'CheckIndexMin用做记住最后结尾字符串的位置
                     End If
@@ -115,7 +116,7 @@ Public Class frmMain
                 CheckIndexMax = CheckIndexMax + 1
             End While
             If CheckIndexMin <> CheckIndexMax Then
-                PartialStr = System.Text.Encoding.Unicode.GetString(LestenerData, CheckIndexMin, CheckIndexMax - CheckIndexMin)
+                PartialStr = PartialStr & System.Text.Encoding.Unicode.GetString(LestenerData, CheckIndexMin, CheckIndexMax - CheckIndexMin)
             End If
             SyncLock LestenerClient.GetStream
                 LestenerClient.GetStream.BeginRead(LestenerData, 0, LestenerClient.ReceiveBufferSize, AddressOf LestenerReceiveMessage, Nothing) '继续接收
@@ -1121,7 +1122,7 @@ QuitUser:
             For i As UInteger = 0 To UserChatBoxList.Length - 1
                 If UserChatBoxDefineList(i) AndAlso PanelUserList.Controls.Contains(UserChatBoxList(i)) = True Then
                     If i > 0 Then
-                        UserChatBoxList(i).Location = New System.Drawing.Point(0, UserChatBoxList(i - 1).Location.Y + UserChatBoxList(i - 1).Height)
+                        UserChatBoxList(i).Location = New System.Drawing.Point(0, UserNumber) 'UserNumber为前面各用户框的高度之和
                     Else
                         UserChatBoxList(i).Location = New System.Drawing.Point(0, 0)
                     End If
@@ -1226,7 +1227,7 @@ QuitUser:
     Private Sub NewChatForm_Dispose()
         Try
             For i As Integer = 1 To UserChatBoxList.Length - 1
-                If UserChatBoxList(i).BoxDoubleClick Then
+                If UserChatBoxDefineList(i) AndAlso UserChatBoxList(i).BoxDoubleClick Then
                     UserChatBoxList(i).BoxDoubleClick = False
                     If ChatFormDefineList(i) = False Then
                         UserChatFormList(i) = New frmChat()
@@ -1359,10 +1360,15 @@ QuitUser:
                                                 Exit While
                                             ElseIf MessageResult = vbNo Then
                                             ElseIf MessageResult = vbCancel Then
+                                                ReceiveFileUserClientList(j, i).btnAgree.Enabled = True
+                                                Continue For
                                             End If
                                         Else
                                             Exit While
                                         End If
+                                    Else '不选文件夹,回到接收窗口
+                                        ReceiveFileUserClientList(j, i).btnAgree.Enabled = True
+                                        Continue For
                                     End If
                                 End While
                                 Dim ReceiveFileUserPort As Int32 = Me.StartupFileReceive(UsersInformationList(0).PortIP, ReceiveFileUserClientList(j, i).FileSize, UsersInformationList(i).Name, FileOutPathstr, j, i)

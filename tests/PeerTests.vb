@@ -21,16 +21,22 @@ Public Class PeerTests
     <Fact>
     Public Sub PeerLeavesAndJoinsAgain()
         If RunsInOwnProcess() Then Return
-        Using Other As New Peer("乙", "127.0.0.3")
+        Using Other As New Peer("乙", "127.0.0.3"), Third As New Peer("丙", "127.0.0.4")
             Dim Main As frmMain = StartProgram()
             Other.JoinProgram()
+            Third.Send("[UserJoinOk]")
+            WaitForBalloon("丙_用户已上线")
             Other.Send("[UserLeft]")
             WaitForBalloon("乙_用户已离线")
-            Assert.Equal({"甲"}, ListedUsers(Main))
+            Assert.Equal({"甲", "丙"}, ListedUsers(Main))
+            ' 丙, in the slot after the one 乙 left, moves up under 甲, and its talk opens a chat.
+            WaitUntil(Function() Ui(Function() Main.UserChatBoxList(2).Top = Main.UserChatBoxList(0).Height), "丙 under 甲")
+            Third.Send(Peer.TalkMatter("{\rtf1\ansi still here}"))
+            WaitUntil(Function() OpenForms(Of frmChat)().Any(Function(Chat) Ui(Function() Chat.Text = "丙" AndAlso Chat.rtxtReceive.Text.Contains("still here"))), "丙's talk")
             ' A copy that signs in later sends [UserJoin] itself and is answered.
             Other.Send("[UserJoin]")
             Assert.Contains("[UserSendStart]甲,127.0.0.2[UserSendEnd]", Other.WaitForFrame("[UserJoinOk]"))
-            WaitUntil(Function() ListedUsers(Main).SequenceEqual({"甲", "乙"}), "乙 back in the list")
+            WaitUntil(Function() ListedUsers(Main).SequenceEqual({"甲", "丙", "乙"}), "乙 back in the list")
         End Using
     End Sub
 
@@ -40,8 +46,9 @@ Public Class PeerTests
         Using Other As New Peer("乙", "127.0.0.3"), Third As New Peer("丙", "127.0.0.4")
             Dim Main As frmMain = StartProgram()
             Other.JoinProgram()
+            ' Text before a frame's start, such as the rest of a broken one, is passed over.
             Dim Split As String = Third.Frame("[UserJoinOk]")
-            Peer.Write(Split.Substring(0, 41), Split.Substring(41))
+            Peer.Write("[SendMatterEnd]" & Split.Substring(0, 41), Split.Substring(41))
             WaitForBalloon("丙_用户已上线")
             Peer.Write(Other.Frame("[UserLeft]") & Third.Frame("[UserLeft]"))
             WaitUntil(Function() ListedUsers(Main).SequenceEqual({"甲"}), "both peers gone")

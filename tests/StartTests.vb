@@ -122,6 +122,8 @@ Public Class StartTests
             WaitUntil(Function() Main.IsDisposed, "the program's end")
             ' The icon leaves the tray while the message loop runs: at exit Mono's finalizer waits for it.
             Assert.False(Main.NotifyIconMe.Visible)
+            ' The listener's end of the program's own connection, closed by the quit, reads no more.
+            Assert.InRange(BusySeconds(2), 0, 1)
         End Using
     End Sub
 

@@ -194,9 +194,9 @@ Public Module TestProgram
 
     ''' <summary>
     ''' Waits for the program's common dialog of that kind (file, folder, font), lets the test fill
-    ''' it in and closes it with OK.
+    ''' it in and closes it with OK, or the result given.
     ''' </summary>
-    Public Sub AnswerDialog(Of T As CommonDialog)(ByVal FillIn As Action(Of T))
+    Public Sub AnswerDialog(Of T As CommonDialog)(ByVal FillIn As Action(Of T), Optional ByVal Result As DialogResult = DialogResult.OK)
         Dim OwnerField As FieldInfo = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic).GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
         Dim Shown As Form = Nothing
         WaitUntil(Function()
@@ -206,9 +206,16 @@ Public Module TestProgram
         Dim Dialog As T = DirectCast(OwnerField.GetValue(Shown), T)
         Ui(Sub()
                FillIn(Dialog)
-               Shown.DialogResult = DialogResult.OK
+               Shown.DialogResult = Result
            End Sub)
     End Sub
+
+    ''' <summary>Seconds of processor time the process takes while the test sleeps that long: a spinning loop takes them all.</summary>
+    Public Function BusySeconds(ByVal Seconds As Integer) As Double
+        Dim Before As TimeSpan = Process.GetCurrentProcess().TotalProcessorTime
+        Thread.Sleep(Seconds * 1000)
+        Return (Process.GetCurrentProcess().TotalProcessorTime - Before).TotalSeconds
+    End Function
 
     Public Const MainTitle As String = "^LanChat V1\.0$"
 
