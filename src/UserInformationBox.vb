@@ -59,7 +59,7 @@ Public Class UserInformationBox
 
         End Get
         Set(ByVal Value As Color)
-            Me.lblText.BackColor = Me.BackColor
+            Me.lblText.BackColor = Value
         End Set
     End Property
     Public Property FrontColor() As Color

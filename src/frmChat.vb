@@ -185,7 +185,7 @@ Public Class frmChat
                 Dim TextFontString As String = strConfig.Substring(TextFontStringIndex, TextFontStringLength)
                 Dim TextFontArray As String() = TextFontString.Split(";")
                 Try
-                    ' The fields are R;G;B;name;size;italic;strikeout;underline;bold;flag. A
+                    ' The fields are R;G;B;name;size;italic;strikeout;underline;bold;regular. A
                     ' channel outside 0-255, a non-numeric value or fewer than ten fields throws,
                     ' and the Catch falls back to the shared font and colour.
                     rtxtSend.ForeColor = Color.FromArgb(255, CInt(TextFontArray(0)), CInt(TextFontArray(1)), CInt(TextFontArray(2)))
@@ -235,9 +235,8 @@ Public Class frmChat
     Private Sub frmChat_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Try
             Dim g As Graphics = e.Graphics
-            ' Alpha spans 100 to 319. Above 255 FromArgb throws, and the Catch skips the border
-            ' for that paint. The colour channels span 1 to 250.
-            Dim alpha As Integer = Int(220 * Rnd() + 100)
+            ' Alpha spans 100 to 254 and the colour channels 1 to 250.
+            Dim alpha As Integer = Int(155 * Rnd() + 100)
             Dim red As Integer = Int(250 * Rnd() + 1)
             Dim blue As Integer = Int(250 * Rnd() + 1)
             Dim green As Integer = Int(250 * Rnd() + 1)
@@ -247,11 +246,13 @@ Public Class frmChat
             g.DrawLine(pn, Me.Width - 1, Me.Height - 1, 0, Me.Height - 1)
             g.DrawLine(pn, 0, Me.Height - 1, 0, 0)
             ' The 1-pixel black line is drawn over the centre of the wider coloured one.
+            pn.Dispose()
             pn = New Pen(Color.FromArgb(255, 0, 0, 0), 1)
             g.DrawLine(pn, 0, 0, Me.Width - 1, 0)
             g.DrawLine(pn, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
             g.DrawLine(pn, Me.Width - 1, Me.Height - 1, 0, Me.Height - 1)
             g.DrawLine(pn, 0, Me.Height - 1, 0, 0)
+            pn.Dispose()
         Catch ex As Exception
 
         End Try
@@ -262,7 +263,7 @@ Public Class frmChat
             ' This is drawn through CreateGraphics, so it lasts only until the next Paint, which
             ' picks a new random colour.
             Dim g As Graphics = Me.CreateGraphics
-            Dim alpha As Integer = Int(220 * Rnd() + 100)
+            Dim alpha As Integer = Int(155 * Rnd() + 100)
             Dim red As Integer = Int(250 * Rnd() + 1)
             Dim blue As Integer = Int(250 * Rnd() + 1)
             Dim green As Integer = Int(250 * Rnd() + 1)
@@ -271,11 +272,14 @@ Public Class frmChat
             g.DrawLine(pn, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
             g.DrawLine(pn, Me.Width - 1, Me.Height - 1, 0, Me.Height - 1)
             g.DrawLine(pn, 0, Me.Height - 1, 0, 0)
+            pn.Dispose()
             pn = New Pen(Color.FromArgb(255, 0, 0, 0), 1)
             g.DrawLine(pn, 0, 0, Me.Width - 1, 0)
             g.DrawLine(pn, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
             g.DrawLine(pn, Me.Width - 1, Me.Height - 1, 0, Me.Height - 1)
             g.DrawLine(pn, 0, Me.Height - 1, 0, 0)
+            pn.Dispose()
+            g.Dispose()
         Catch ex As Exception
 
         End Try
@@ -328,6 +332,7 @@ Public Class frmChat
             rtxtSend.Select(rtxtSend.Text.Length, 0)
             rtxtSend.Focus()
         End If
+        IceCaptureForm.Dispose()
     End Sub
 
     Private Sub btnTextFont_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTextFont.Click
@@ -369,7 +374,7 @@ Public Class frmChat
                 strConfig = strConfig.Substring(0, strConfig.IndexOf("[TextFont&TextColor_Start]"))
                 ' Only the text between the markers is replaced; whatever came before and after
                 ' them is kept. Black 宋体 at size 11 is written as
-                ' "0;0;0;宋体;11;False;False;False;False;0;".
+                ' "0;0;0;宋体;11;False;False;False;False;True;".
                 strConfig = strConfig & "[TextFont&TextColor_Start]" _
                               & TextColor.R & ";" & TextColor.G & ";" & TextColor.B & ";" _
                               & TextFont.Name & ";" _
@@ -378,7 +383,7 @@ Public Class frmChat
                               & TextFont.Strikeout & ";" _
                               & TextFont.Underline & ";" _
                               & TextFont.Bold & ";" _
-                              & 0 & ";" _
+                              & (TextFont.Style = FontStyle.Regular) & ";" _
                               & "[TextFont&TextColor_End]" _
                               & ConfigNewString
                 Dim bytConfig As Byte() = System.Text.Encoding.Unicode.GetBytes(strConfig)
@@ -388,7 +393,7 @@ Public Class frmChat
                 My.Computer.FileSystem.WriteAllBytes(ConfigFilePath, bytConfig, False)
             Else
                 ' With no markers found, the section is appended to any existing text. This form
-                ' omits the last ";", but both forms read back with the tenth field as "0".
+                ' omits the last ";", but both forms read back the same ten fields.
                 strConfig = strConfig _
                             & "[TextFont&TextColor_Start]" _
                             & TextColor.R & ";" & TextColor.G & ";" & TextColor.B & ";" _
@@ -398,7 +403,7 @@ Public Class frmChat
                             & TextFont.Strikeout & ";" _
                             & TextFont.Underline & ";" _
                             & TextFont.Bold & ";" _
-                            & 0 _
+                            & (TextFont.Style = FontStyle.Regular) _
                             & "[TextFont&TextColor_End]"
                 Dim bytConfig As Byte() = System.Text.Encoding.Unicode.GetBytes(strConfig)
                 For i As UInteger = 0 To bytConfig.Length - 1

@@ -24,6 +24,7 @@ Public Class frmExpressionPanel
             G.DrawLine(p, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
             G.DrawLine(p, Me.Width - 1, Me.Height - 1, 0, Me.Height - 1)
             G.DrawLine(p, 0, Me.Height - 1, 0, 0)
+            p.Dispose()
 
         Catch ex As Exception
 
@@ -39,6 +40,8 @@ Public Class frmExpressionPanel
             If Panel1.Controls.Count > 0 Then
                 Panel1.Controls.Clear()
                 Application.DoEvents()
+                ' A page button pressed during DoEvents has loaded its own page; this one stops.
+                If Page <> _PageCount Then Exit Sub
             End If
         Catch ex As Exception
 
@@ -65,14 +68,16 @@ Public Class frmExpressionPanel
                     ImageList(PageImageCount).Image = My.Resources.Resources._23
                 End If
                 Application.DoEvents()
+                If Page <> _PageCount Then Exit Sub
                 PageImageCount += 1
             Next
         Next
     End Sub
     Private Sub PictureMouse_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Dim Point As New Point
-        Point.X = MousePosition.X - Me.Location.X
-        Point.Y = MousePosition.Y - Me.Location.Y
+        ' The images are placed in Panel1, so the mouse is taken relative to Panel1 too.
+        Point.X = Panel1.PointToClient(MousePosition).X
+        Point.Y = Panel1.PointToClient(MousePosition).Y
         For I_0 As Byte = 0 To 41
             ' Global image number, so the reported value matches the file name and array slot,
             ' e.g. page 1, cell 3 gives 45.

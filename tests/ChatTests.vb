@@ -89,6 +89,22 @@ Public Class ChatTests
             Dim Panel As frmExpressionPanel = OpenPanel()
             ' 42 pictures a page, each from its own file.
             Assert.Equal(Enumerable.Repeat(1, 42), Ui(Function() Panel.Panel1.Controls.OfType(Of PictureBox)().Select(Function(P) P.Image.Width).ToArray()))
+            ' Back, pressed while the next page still loads, shows its own page, and nothing fails.
+            Dim Failures As New List(Of Exception)
+            Ui(Sub() AddHandler Application.ThreadException, Sub(sender, e) Failures.Add(e.Exception))
+            Dim FirstCell As Control = Panel.Panel1.Controls(0)
+            Dim NextSpot As Point = ScreenPoint(Panel.btnNextPage), BackSpot As Point = ScreenPoint(Panel.btnBackPage)
+            ' Both clicks wait while the program is busy, so back comes in while next still loads.
+            Dim Busy As New ManualResetEvent(False)
+            UiLater(Sub()
+                        Busy.Set()
+                        Thread.Sleep(500)
+                    End Sub)
+            Busy.WaitOne()
+            XDoTool(String.Format("mousemove {0} {1} click 1 mousemove {2} {3} click 1", NextSpot.X, NextSpot.Y, BackSpot.X, BackSpot.Y))
+            WaitUntil(Function() Panel.PageCount = 0 AndAlso Panel.Panel1.Controls.Count = 42 AndAlso Panel.Panel1.Controls(0) IsNot FirstCell, "page 0 again")
+            Thread.Sleep(300)
+            Assert.Equal({"0", "False"}, Ui(Function() {Failures.Count.ToString(), Panel.btnBackPage.Enabled.ToString()}))
             For Page As Integer = 1 To 5
                 Ui(Sub() Panel.btnNextPage.PerformClick())
             Next
@@ -99,8 +115,10 @@ Public Class ChatTests
             Click(Cell)
             WaitUntil(Function() Not Panel.Visible, "the panel to close")
             Assert.Equal(0, Ui(Function() Chat.rtxtSend.TextLength))
+            ' A click at the right edge of 210's cell is 210's, not its neighbour's.
             Panel = OpenPanel()
-            Click(Ui(Function() Panel.Panel1.Controls.OfType(Of PictureBox)()(0)))
+            Dim Edge As Point = ScreenPoint(Ui(Function() Panel.Panel1.Controls.OfType(Of PictureBox)()(0)), 39, 20)
+            XDoTool(String.Format("mousemove {0} {1} click 1", Edge.X, Edge.Y))
             WaitUntil(Function() Ui(Function() Chat.rtxtSend.TextLength) > 0, "the picture of 210.gif")
         End Using
     End Sub
@@ -137,11 +155,12 @@ Public Class ChatTests
     Public Sub FontAndColourAreSavedAndTakenByNewChats()
         If RunsInOwnProcess() Then Return
         StartTests.WriteProgramFile("ConfigLib.dll", "[MainFormConfig_Start]False;False;False;127.0.0.2;127.0.0.3;;;[MainFormConfig_End]" &
-                                    "[TextFont&TextColor_Start]0;0;255;DejaVu Sans;12;False;False;False;True;0;[TextFont&TextColor_End]")
+                                    "[TextFont&TextColor_Start]0;0;255;DejaVu Sans;12;False;False;False;False;True;[TextFont&TextColor_End]")
         Using Other As New Peer("乙", "127.0.0.3")
             Dim Chat As frmChat = OpenChatWithPeer(Other)
-            ' The first window reads the saved colour and bold font.
-            Assert.Equal({Color.Blue.ToArgb(), 1}, Ui(Function() {Chat.rtxtSend.ForeColor.ToArgb(), CInt(Chat.rtxtSend.SelectionFont.Style)}))
+            ' The first window reads the saved colour and regular font.
+            Assert.Equal({Color.Blue.ToArgb().ToString(), "DejaVu Sans", "12", "Regular"}, Ui(Function() {Chat.rtxtSend.ForeColor.ToArgb().ToString(), Chat.rtxtSend.SelectionFont.Name,
+                                                                                                          Chat.rtxtSend.SelectionFont.Size.ToString(), Chat.rtxtSend.SelectionFont.Style.ToString()}))
             UiLater(Sub() Chat.btnTextFont.PerformClick())
             AnswerDialog(Of FontDialog)(Sub(Dialog)
                                             Dialog.Font = New Font("DejaVu Serif", 14, FontStyle.Italic)
@@ -149,7 +168,8 @@ Public Class ChatTests
                                         End Sub)
             WaitUntil(Function() Ui(Function() Chat.rtxtSend.Font.Name = "DejaVu Serif" AndAlso Chat.rtxtSend.ForeColor.ToArgb() = Color.Red.ToArgb()), "the new font")
             Dim Saved As String = StartTests.ReadProgramFile("ConfigLib.dll")
-            Assert.Contains("[TextFont&TextColor_Start]255;0;0;DejaVu Serif;14;True;False;False;False;0;[TextFont&TextColor_End]", Saved)
+            ' The tenth field tells a regular font.
+            Assert.Contains("[TextFont&TextColor_Start]255;0;0;DejaVu Serif;14;True;False;False;False;False;[TextFont&TextColor_End]", Saved)
             Assert.Contains("[MainFormConfig_Start]", Saved)
             Ui(Sub() Chat.bntFormExit.PerformClick())
             Dim Again As frmChat = OpenChat(ProgramForm, "乙")
