@@ -6,17 +6,18 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class SendFileStatusBox
 
+    ' Maximum is Integer, so a size over 2 GB is counted in units of ProgressScale bytes.
+    Private ProgressScale As ULong = 1
     Public WriteOnly Property ProgressBarMax() As ULong
         Set(ByVal value As ULong)
-            ' Maximum is Integer, so a value above Int32.MaxValue throws OverflowException on
-            ' conversion.
-            Me.pgbFileSendProgressBar.Maximum = value
+            ProgressScale = value \ Integer.MaxValue + 1UL
+            Me.pgbFileSendProgressBar.Maximum = value \ ProgressScale
         End Set
     End Property
     Public WriteOnly Property ProgressBarValue() As ULong
         Set(ByVal value As ULong)
             ' Must lie within Minimum..Maximum or ProgressBar throws; set ProgressBarMax first.
-            Me.pgbFileSendProgressBar.Value = value
+            Me.pgbFileSendProgressBar.Value = value \ ProgressScale
         End Set
     End Property
     Private _FileSize As String = ""

@@ -157,11 +157,13 @@ Public Class frmSendFileClient
             For ProcessCoun As ULong = 0 To CULng(fs.Length \ FileChunkSize \ 3)
                 Dim FileLocation As ULong = ProcessCoun * FileChunkSize * 3
                 fs.Seek(FileLocation, SeekOrigin.Begin)
-                ' Waits for SendStart to clear the slot before overwriting it.
+                ' Waits for SendStart to clear the slot before overwriting it. A send that stopped
+                ' early has disposed the form, and reading stops too.
                 For BufferCount As Byte = 0 To 2
                     Dim MoveReadLocation As UInteger = BufferCount * FileChunkSize
                     Do Until FileChunkReadFlag(BufferCount) = False
                         Application.DoEvents()
+                        If Me.IsDisposed Then Exit Sub
                     Loop
                     ' Uses ">", so a remainder of exactly FileChunkSize also takes the final
                     ' branch. SendStart tests the same condition, so both threads agree on which
@@ -176,10 +178,12 @@ Public Class frmSendFileClient
                             ' Preserve shrinks the buffer, because the shrink drops their bytes.
                             Do Until FileChunkReadFlag(BufferCount + 1) = False And FileChunkReadFlag(BufferCount + 2) = False
                                 Application.DoEvents()
+                                If Me.IsDisposed Then Exit Sub
                             Loop
                         ElseIf BufferCount = 1 Then
                             Do Until FileChunkReadFlag(BufferCount + 1) = False
                                 Application.DoEvents()
+                                If Me.IsDisposed Then Exit Sub
                             Loop
                         End If
                         ' Shrinks the buffer so its length ends exactly at the end of the file.
@@ -202,8 +206,8 @@ Public Class frmSendFileClient
         Try
             Try
                 Dim i As Byte = 0
-                ' Retries every 50 ms with no limit. The counter only cycles from 0 to 10 and
-                ' never ends the loop.
+                ' Retries every 50 ms and gives up after 11 tries, for example when the receiver
+                ' does not listen or the user has cancelled.
                 Do Until FileTcpClient.Connected = True
                     Application.DoEvents()
                     Try
@@ -212,7 +216,7 @@ Public Class frmSendFileClient
                     End Try
                     i = i + 1
                     If i > 10 Then
-                        i = 0
+                        Exit Do
                     End If
                     Delay(50)
                 Loop
@@ -224,8 +228,10 @@ Public Class frmSendFileClient
                 Dim sendbyte As Integer = FileTcpClient.ReceiveBufferSize
                 Dim SendStream As NetworkStream = FileTcpClient.GetStream
                 fs = New FileStream(_FilePath, FileMode.Open, FileAccess.Read)
-                ' Maximum is an Integer, so the file length must fit in Int32.
-                pgbProgressBar.Maximum = fs.Length
+                ' Maximum is an Integer, so a file over 2 GB is counted on the bar in units of
+                ' ProgressScale bytes.
+                Dim ProgressScale As Long = fs.Length \ Integer.MaxValue + 1
+                pgbProgressBar.Maximum = fs.Length \ ProgressScale
                 Dim numBytesSend As ULong = 0
                 Try
                     ReDim bytesToSend(30000000 - 1)
@@ -244,6 +250,7 @@ Public Class frmSendFileClient
                             ' Waits for the reader to fill this slot.
                             Do Until FileChunkReadFlag(BufferCount) = True
                                 Application.DoEvents()
+                                If Me.IsDisposed Then Exit Sub
                                 lblStatus.Text = "已发送:" & CDbl_2bit(numBytesSend / 1024 / 1024) & "MB" & " >请稍后,正在加速读入文件>>>"
                             Loop
                             If fs.Length - FileLocation - MoveReadLocation > FileChunkSize Then
@@ -259,15 +266,16 @@ Public Class frmSendFileClient
                                             SendStream.Write(bytesToSend, i * sendbyte + MoveReadLocation, FileChunkSize - i * sendbyte)
                                             numBytesSend += FileChunkSize - i * sendbyte
                                         End If
-                                        pgbProgressBar.Value = numBytesSend.ToString
+                                        pgbProgressBar.Value = numBytesSend \ ProgressScale
                                     Next
                                 Catch ex As Exception
                                     MsgBox("抱歉,文件发送失败...")
                                     Call Me.Dispose()
+                                    Exit Sub
                                 End Try
-                                ' When everything read so far has been sent, this leaves the whole
-                                ' send loop and goes to the completion message.
-                                Select Case numBytesSend <> numBytesRead
+                                ' When the whole file has been sent, this leaves the whole send loop
+                                ' and goes to the completion message.
+                                Select Case numBytesSend <> fs.Length
                                     Case True
                                     Case False
                                         Exit Try
@@ -285,24 +293,25 @@ Public Class frmSendFileClient
                                             SendStream.Write(bytesToSend, i * sendbyte + MoveReadLocation, SendYY - i * sendbyte)
                                             numBytesSend += SendYY - i * sendbyte
                                         End If
-                                        pgbProgressBar.Value = numBytesSend.ToString
+                                        pgbProgressBar.Value = numBytesSend \ ProgressScale
                                     Next
                                 Catch ex As Exception
                                     MsgBox("抱歉,文件发送失败...")
                                     Call Me.Dispose()
+                                    Exit Sub
                                 End Try
                                 Exit Try
                             End If
                             ' Hands the slot back to the reader.
                             FileChunkReadFlag(BufferCount) = False
                             Now_Second = Now.Second
-                            ' Now.Second wraps at 60. Example: from 58 to 2 gives 2 + 59 - 58 = 3
+                            ' Now.Second wraps at 60. Example: from 58 to 2 gives 2 + 60 - 58 = 4
                             ' seconds. Within the same second the count stays 0, so the speed is
                             ' not updated.
                             If Now_Second > Fore_Second Then
                                 SendSpeedSeconds = Now_Second - Fore_Second
                             ElseIf Now_Second < Fore_Second Then
-                                SendSpeedSeconds = Now_Second + 59 - Fore_Second
+                                SendSpeedSeconds = Now_Second + 60 - Fore_Second
                             End If
                             If SendSpeedSeconds > 0 Then
                                 Fore_Second = Now.Second
@@ -370,8 +379,9 @@ Public Class frmSendFileClient
     End Sub
 
     Private Sub frmSendFileClient_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing from the title bar is always refused. The window goes away only through Dispose.
-        e.Cancel = True
+        ' Closing from the title bar is refused; the window goes away through Dispose. Closing for
+        ' an application exit or a Windows shutdown goes ahead.
+        e.Cancel = (e.CloseReason = CloseReason.UserClosing)
     End Sub
 
     Private Sub tmrStartSendFile_Tick(sender As Object, e As EventArgs) Handles tmrStartSendFile.Tick

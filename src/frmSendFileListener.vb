@@ -206,19 +206,26 @@ Public Class frmSendFileListener
             btnAgree.Enabled = False
             FileListener = New TcpListener(Net.IPAddress.Parse(_IPAddress), _PortNo)
             FileListener.Start()
+            ' The sender is awaited with DoEvents, so the window stays responsive and a cancel ends
+            ' the wait.
+            Do Until _CancelFileReceive OrElse FileListener.Pending
+                Application.DoEvents()
+                Thread.Sleep(20)
+            Loop
+            If _CancelFileReceive Then Exit Sub
             FileTcpClient = FileListener.AcceptTcpClient
             _ClientConnected = True
 
             TcpStream = FileTcpClient.GetStream
-            ' Append keeps any bytes already in the file and writes after them. A missing file is
-            ' created.
-            Dim FileStreamsize As New FileStream(_FileOutPath, FileMode.Append, FileAccess.Write)
+            ' Create starts the file empty, whether or not it was there before.
+            Dim FileStreamsize As New FileStream(_FileOutPath, FileMode.Create, FileAccess.Write)
             ' ReDim with an upper bound n gives n + 1 elements, but reads only fill the first n.
             ReDim Buf(FileTcpClient.ReceiveBufferSize)
 
-            ' ProgressBar.Maximum is an Integer, so the UInt64 size must fit in Int32 (at most
-            ' 2,147,483,647 bytes).
-            pgbProgressBar.Maximum = _FileSize
+            ' ProgressBar.Maximum is an Integer, so a file over 2 GB is counted on the bar in units
+            ' of ProgressScale bytes.
+            Dim ProgressScale As UInt64 = _FileSize \ Integer.MaxValue + 1UL
+            pgbProgressBar.Maximum = _FileSize \ ProgressScale
 
             Dim bFlag As Boolean = False
             Dim i As Integer = 0
@@ -234,11 +241,11 @@ Public Class frmSendFileListener
                         BackTime = Now.Second
                         ' This gets the elapsed seconds from Now.Second, which wraps at each
                         ' minute. For example, going from SpendTime 58 to BackTime 1 gives i = 1 +
-                        ' 59 - 58 = 2.
+                        ' 60 - 58 = 3.
                         If BackTime > SpendTime Then
                             i = BackTime - SpendTime
                         ElseIf BackTime < SpendTime Then
-                            i = BackTime + 59 - SpendTime
+                            i = BackTime + 60 - SpendTime
                         End If
                         ' Speed and status only update once a second boundary has passed. i is
                         ' reset afterwards so the next read does not reuse the old interval.
@@ -257,21 +264,23 @@ Public Class frmSendFileListener
                             Application.DoEvents()
                         End If
                     Else
+                        ' Zero bytes: the sender has closed the connection, and no more data comes.
                         _FileReceiveSpeed = 0
+                        _CancelFileReceive = True
                         Application.DoEvents()
                     End If
-                    pgbProgressBar.Value = TotalBytes
+                    pgbProgressBar.Value = TotalBytes \ ProgressScale
                     Application.DoEvents()
-                    ' Receiving counts as complete once TotalBytes reaches _FileSize - 1 or more.
-                    If TotalBytes > (_FileSize - 2) Then
+                    ' Receiving counts as complete once TotalBytes reaches _FileSize.
+                    If TotalBytes >= _FileSize Then
                         bFlag = True
                         tmrStartReceive.Enabled = False
                         ' This becomes True when the data is complete, before the streams and
                         ' socket are closed.
                         _ReceiveDisposeDone = True
                     End If
-                    ' The cancel flag is set by btnCancel_Click (run during DoEvents) or by
-                    ' CancelFileReceive. It is checked after every read.
+                    ' The cancel flag is set by btnCancel_Click (run during DoEvents), by
+                    ' CancelFileReceive or by a closed connection. It is checked after every read.
                     If _CancelFileReceive = True Then
                         Try
                             FileStreamsize.Close()
@@ -285,7 +294,14 @@ Public Class frmSendFileListener
                         End Try
                     End If
                 Catch ex As Exception
+                    Try
+                        FileStreamsize.Close()
+                        FileTcpClient.Close()
+                        FileListener.Stop()
+                    Catch
+                    End Try
                     Me.Dispose()
+                    Exit Sub
                 End Try
             Loop Until bFlag = True
             pgbProgressBar.Value = pgbProgressBar.Maximum
@@ -303,6 +319,7 @@ Public Class frmSendFileListener
             End Try
             FileTcpClient.Close()
         Catch ex As Exception
+            MsgBox("抱歉,文件接收失败...")
         End Try
     End Sub
 
@@ -361,8 +378,8 @@ Public Class frmSendFileListener
                 End If
             Catch ex As Exception
             End Try
-            ' This runs on the UI thread. AcceptTcpClient blocks the window until the peer
-            ' connects, and after that DoEvents keeps it responsive.
+            ' This runs on the UI thread; DoEvents keeps the window responsive while StartListen
+            ' waits for the peer and receives.
             StartListen()
         Catch ex As Exception
         End Try
@@ -381,9 +398,9 @@ Public Class frmSendFileListener
     End Function
 
     Private Sub frmSendFileListener_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' The window can never be closed from its frame. It goes away only through the Dispose
-        ' calls in this class.
-        e.Cancel = True
+        ' The window cannot be closed from its frame. It goes away through the Dispose calls in
+        ' this class; closing for an application exit or a Windows shutdown goes ahead.
+        e.Cancel = (e.CloseReason = CloseReason.UserClosing)
     End Sub
 
 End Class

@@ -5,6 +5,7 @@ Public Class frmSendFileStatusBox
 #Region "Variable"
     Private MebtnSendFileConsentClickFlag As Boolean = False '是否同意接收，这是一个内部标识，它的作用是与例子中的布尔变量按钮的作用一致，是为了确定什么时候开始发送，不要理解为是否点击了
     Private MebtnSendFileCancelClickFlag As Boolean = False '是否点击了取消文件发送
+    Private ProgressScale As ULong = 1 '进度条的Maximum是Integer,超过2GB的文件按ProgressScale个字节一格计算
 #End Region
 #Region "Property At Client Code define"
     Public WriteOnly Property FormTitle() As String 'FormTitle，可写入的
@@ -15,13 +16,14 @@ Public Class frmSendFileStatusBox
 
     Public WriteOnly Property ProgressBarMax() As ULong 'ProgressBarMax 值是多少，这是为了设定进度条的最大范围，是一个例子中设定好了的，自己可以修改时设定，也可以自己为一个文件发送时
         Set(ByVal value As ULong)
-            Me.pgbFileSendProgressBar.Maximum = CInt(value)
+            ProgressScale = value \ CULng(Integer.MaxValue) + 1UL
+            Me.pgbFileSendProgressBar.Maximum = CInt(value \ ProgressScale)
         End Set
     End Property
 
     Public WriteOnly Property ProgressBarValue() As ULong '进度条的值，这个值应该为后面循环发送的文件大小 像 MebProgressBarMAX 一样 它的作用是显示已发送大小，顺便修改进度条
         Set(ByVal value As ULong)
-            Me.pgbFileSendProgressBar.Value = CInt(value)
+            Me.pgbFileSendProgressBar.Value = CInt(value \ ProgressScale)
         End Set
     End Property
 
@@ -93,7 +95,7 @@ Public Class frmSendFileStatusBox
             ToolTip.SetToolTip(btnSendFileOK, "同意接收")
 
             Dim percent As String = ((pgbFileSendProgressBar.Value / pgbFileSendProgressBar.Maximum) * 100).ToString()
-            ToolTip.SetToolTip(pgbFileSendProgressBar, "已处理百分之:" & percent.Substring(0, percent.IndexOf(".")))
+            ToolTip.SetToolTip(pgbFileSendProgressBar, "已处理百分之:" & percent.Split("."c)(0))
         Catch ex As Exception
 
         End Try

@@ -8,6 +8,21 @@ Public Class FileTests
         Return OpenForms(Of T)().Where(Function(F) F.Visible).Last()
     End Function
 
+    ''' <summary>Has 乙 offer a file in that slot and returns the offer window.</summary>
+    Private Shared Function Offer(ByVal Other As Peer, ByVal Slot As Integer, ByVal Name As String, ByVal Size As Integer) As frmSendFileListener
+        Other.Send("[SendFileStart]" & Size & "," & Slot & ",/home/乙/" & Name & "[SendFileEnd]")
+        WaitUntil(Function() OpenForms(Of frmSendFileListener)().Any(Function(F) F.Visible AndAlso F.lblName.Text = "文件:" & Name), "the offer of " & Name)
+        Return OpenForms(Of frmSendFileListener)().First(Function(F) F.Visible AndAlso F.lblName.Text = "文件:" & Name)
+    End Function
+
+    ''' <summary>Presses 接收, picks the folder and returns the port that the answer names.</summary>
+    Private Shared Function Agree(ByVal Other As Peer, ByVal Offered As frmSendFileListener, ByVal Slot As Integer, ByVal Folder As String) As Integer
+        UiLater(Sub() Offered.btnAgree.PerformClick())
+        AnswerDialog(Of FolderBrowserDialog)(Sub(Dialog) Dialog.SelectedPath = Folder)
+        Dim Answer As String = Other.WaitForFrame("," & Slot & ",[SendFileRespondEnd]")
+        Return CInt(Answer.Split({"[SendFileRespondStart]"}, StringSplitOptions.None)(1).Split(","c)(0))
+    End Function
+
     ''' <summary>Types the path into Mono's file dialog and presses its Open button.</summary>
     Private Shared Sub ChooseFile(ByVal Dialog As FileDialog, ByVal FilePath As String)
         Dim Part As Func(Of String, Object) = Function(Name) GetType(FileDialog).GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Dialog)
@@ -20,13 +35,16 @@ Public Class FileTests
         If RunsInOwnProcess() Then Return
         Using Other As New Peer("乙", "127.0.0.3")
             Dim Chat As frmChat = ChatTests.OpenChatWithPeer(Other)
-            Dim Source As String = StartupFile("send me.txt")
-            File.WriteAllText(Source, "line 1" & vbLf & "line 2" & vbLf & "line 3")
+            ' Over 30 MB: the last slot of the file comes after a whole round of three 10 MB slots.
+            Dim Source As String = StartupFile("send me.bin")
+            Dim Content(34999999) As Byte
+            Call New Random(1).NextBytes(Content)
+            File.WriteAllBytes(Source, Content)
             UiLater(Sub() Chat.btnSendFile.PerformClick())
             AnswerDialog(Of OpenFileDialog)(Sub(Dialog) ChooseFile(Dialog, Source))
-            Assert.Contains("[SendFileStart]20,0," & Source & "[SendFileEnd]", Other.WaitForFrame("[SendFileStart]"))
+            Assert.Contains("[SendFileStart]35000000,0," & Source & "[SendFileEnd]", Other.WaitForFrame("[SendFileStart]"))
             Dim Sending As frmSendFileClient = Shown(Of frmSendFileClient)(1)
-            Assert.Equal({"文件: send me.txt", "稍后,正在等待对方接收..."}, Ui(Function() {Sending.lblName.Text, Sending.lblStatus.Text}))
+            Assert.Equal({"文件: send me.bin", "稍后,正在等待对方接收..."}, Ui(Function() {Sending.lblName.Text, Sending.lblStatus.Text}))
             ' Port 800 of 乙 is busy with another file, so it answers 801.
             Dim Receiver As New TcpListener(IPAddress.Parse("127.0.0.3"), 801)
             Receiver.Start()
@@ -34,7 +52,7 @@ Public Class FileTests
                 Other.Send("[SendFileRespondStart]801,0,[SendFileRespondEnd]")
                 Using Connection As TcpClient = Receiver.AcceptTcpClient(), Arrived As New MemoryStream()
                     Connection.GetStream().CopyTo(Arrived)
-                    Assert.Equal(File.ReadAllBytes(Source), Arrived.ToArray())
+                    Assert.True(Content.SequenceEqual(Arrived.ToArray()), "the file arrives whole")
                 End Using
             Finally
                 Receiver.Stop()
@@ -53,25 +71,30 @@ Public Class FileTests
             Other.JoinProgram()
             Dim Folder As String = StartupFile("Received")
             Directory.CreateDirectory(Folder)
-            Dim Receive As Func(Of Integer, String, String, frmSendFileListener) =
-                Function(Slot, Name, Text)
-                    Other.Send("[SendFileStart]" & Text.Length & "," & Slot & ",/home/乙/" & Name & "[SendFileEnd]")
-                    Dim Offer As frmSendFileListener = Shown(Of frmSendFileListener)(Slot + 1)
-                    Assert.Equal("文件:" & Name, Ui(Function() Offer.lblName.Text))
-                    UiLater(Sub() Offer.btnAgree.PerformClick())
-                    AnswerDialog(Of FolderBrowserDialog)(Sub(Dialog) Dialog.SelectedPath = Folder)
+            Dim Receive As Action(Of frmSendFileListener, Integer, String, String) =
+                Sub(Offered, Slot, Name, Text)
                     ' The answer names the receiver's port: 800 and up, one a file not yet done.
-                    Dim Answer As String = Other.WaitForFrame("[SendFileRespondStart]" & (800 + Slot) & "," & Slot & ",[SendFileRespondEnd]")
-                    Using Sender As New TcpClient("127.0.0.2", 800 + Slot)
+                    Dim Port As Integer = Agree(Other, Offered, Slot, Folder)
+                    Assert.Equal(800 + Slot, Port)
+                    ' The last byte comes in a read of its own.
+                    Using Sender As New TcpClient("127.0.0.2", Port)
                         Dim Data() As Byte = Text.Select(Function(C) CByte(AscW(C))).ToArray()
-                        Sender.GetStream().Write(Data, 0, Data.Length)
+                        Sender.GetStream().Write(Data, 0, Data.Length - 1)
+                        Thread.Sleep(300)
+                        Sender.GetStream().Write(Data, Data.Length - 1, 1)
                     End Using
-                    WaitUntil(Function() Ui(Function() Offer.btnCancel.Text = "完成" AndAlso Offer.lblStatus.Text.StartsWith("接收完成")), "the receiver's 完成")
+                    WaitUntil(Function() Ui(Function() Offered.btnCancel.Text = "完成" AndAlso Offered.lblStatus.Text.StartsWith("接收完成")), "the receiver's 完成")
                     Assert.Equal(Text, File.ReadAllText(Path.Combine(Folder, Name)))
-                    Return Offer
-                End Function
-            Dim First As frmSendFileListener = Receive(0, "notes.txt", String.Concat(Enumerable.Repeat("a first file of 1 MB" & vbLf, 50000)))
-            Receive(1, "more notes.txt", "second file, before the first is done")
+                End Sub
+            Dim FirstText As String = String.Concat(Enumerable.Repeat("a first file of 1 MB" & vbLf, 50000))
+            Dim First As frmSendFileListener = Offer(Other, 0, "notes.txt", FirstText.Length)
+            ' A folder dialog closed with Cancel leaves the offer, with 接收 to press again.
+            UiLater(Sub() First.btnAgree.PerformClick())
+            AnswerDialog(Of FolderBrowserDialog)(Sub(Dialog) Dialog.SelectedPath = Folder, DialogResult.Cancel)
+            WaitUntil(Function() Ui(Function() First.btnAgree.Enabled), "接收 to press again")
+            Receive(First, 0, "notes.txt", FirstText)
+            Dim SecondText As String = "second file, before the first is done"
+            Receive(Offer(Other, 1, "more notes.txt", SecondText.Length), 1, "more notes.txt", SecondText)
             Ui(Sub() First.btnCancel.PerformClick())
             Assert.True(First.IsDisposed)
         End Using
@@ -83,20 +106,55 @@ Public Class FileTests
         Using Other As New Peer("乙", "127.0.0.3")
             Dim Main As frmMain = StartProgram()
             Other.JoinProgram()
-            Other.Send("[SendFileStart]5,0,/home/乙/unwanted.txt[SendFileEnd]")
-            Dim Offer As frmSendFileListener = Shown(Of frmSendFileListener)(1)
-            Ui(Sub() Offer.btnCancel.PerformClick())
+            Dim Unwanted As frmSendFileListener = Offer(Other, 0, "unwanted.txt", 5)
+            Ui(Sub() Unwanted.btnCancel.PerformClick())
             WaitForMessage("确定要取消接收?")
-            Assert.True(Offer.IsDisposed)
+            Assert.True(Unwanted.IsDisposed)
+            ' A receiver waiting for the sender still takes the cancel.
+            Dim Folder As String = StartupFile("Received")
+            Directory.CreateDirectory(Folder)
+            Dim Waiting As frmSendFileListener = Offer(Other, 1, "waiting.txt", 5)
+            Agree(Other, Waiting, 1, Folder)
+            UiLater(Sub() Waiting.btnCancel.PerformClick())
+            WaitUntil(Function() Waiting.IsDisposed, "the waiting receiver to go")
+            ' A sender that closes the connection before the whole file is there: the receiver goes.
+            Dim Cut As frmSendFileListener = Offer(Other, 2, "cut.txt", 100000)
+            Using Sender As New TcpClient("127.0.0.2", Agree(Other, Cut, 2, Folder))
+                Sender.GetStream().Write(New Byte(999) {}, 0, 1000)
+            End Using
+            WaitUntil(Function() Cut.IsDisposed, "the cut receiver to go")
             Dim Chat As frmChat = ChatTests.OpenChat(Main, "乙")
             File.WriteAllText(StartupFile("unsent.txt"), "never sent")
             UiLater(Sub() Chat.btnSendFile.PerformClick())
             AnswerDialog(Of OpenFileDialog)(Sub(Dialog) ChooseFile(Dialog, StartupFile("unsent.txt")))
             Dim Sending As frmSendFileClient = Shown(Of frmSendFileClient)(1)
+            ' Answered with a port where nothing listens, the sender stops trying.
+            Other.Send("[SendFileRespondStart]801,0,[SendFileRespondEnd]")
+            Thread.Sleep(2000)
+            Assert.InRange(BusySeconds(2), 0, 1)
             Ui(Sub() Sending.btnCancel.PerformClick())
             WaitForMessage("确定要取消发送?")
             Assert.Contains("[SendMatterStart][SendFileCancelStart]0[SendFileCancelEnd][SendMatterEnd]", Other.WaitForFrame("[SendFileCancelStart]"))
             Assert.True(Sending.IsDisposed)
+            ' A receiver that goes mid-file: one message, and the sender and its reader stop.
+            File.WriteAllBytes(StartupFile("big.bin"), New Byte(34999999) {})
+            UiLater(Sub() Chat.btnSendFile.PerformClick())
+            AnswerDialog(Of OpenFileDialog)(Sub(Dialog) ChooseFile(Dialog, StartupFile("big.bin")))
+            Shown(Of frmSendFileClient)(1)
+            Dim Receiver As New TcpListener(IPAddress.Parse("127.0.0.3"), 801)
+            Receiver.Start()
+            Try
+                Other.Send("[SendFileRespondStart]801,0,[SendFileRespondEnd]")
+                Using Connection As TcpClient = Receiver.AcceptTcpClient()
+                    Connection.GetStream().Read(New Byte(99999) {}, 0, 100000)
+                    Connection.LingerState = New LingerOption(True, 0)
+                End Using
+            Finally
+                Receiver.Stop()
+            End Try
+            WaitForMessage("抱歉,文件发送失败...")
+            Assert.InRange(BusySeconds(3), 0, 1)
+            Assert.Single(SeenMessages(), "抱歉,文件发送失败...")
         End Using
     End Sub
 End Class
