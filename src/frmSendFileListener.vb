@@ -204,15 +204,16 @@ Public Class frmSendFileListener
             btnCancel.Text = "取消"
 
             btnAgree.Enabled = False
-            FileListener = New TcpListener(Net.IPAddress.Parse(_IPAddress), _PortNo)
-            FileListener.Start()
-            ' The sender is awaited with DoEvents, so the window stays responsive and a cancel ends
-            ' the wait.
-            Do Until _CancelFileReceive OrElse FileListener.Pending
-                Application.DoEvents()
-                Thread.Sleep(20)
-            Loop
-            If _CancelFileReceive Then Exit Sub
+            If FileListener Is Nothing Then
+                FileListener = New TcpListener(Net.IPAddress.Parse(_IPAddress), _PortNo)
+                FileListener.Start()
+            End If
+            ' Until the sender connects, the timer looks again every tick, so the window stays
+            ' responsive and a cancel ends the wait.
+            If Not FileListener.Pending Then
+                tmrStartReceive.Enabled = True
+                Exit Sub
+            End If
             FileTcpClient = FileListener.AcceptTcpClient
             _ClientConnected = True
 
@@ -378,8 +379,8 @@ Public Class frmSendFileListener
                 End If
             Catch ex As Exception
             End Try
-            ' This runs on the UI thread; DoEvents keeps the window responsive while StartListen
-            ' waits for the peer and receives.
+            ' This runs on the UI thread. StartListen returns until the peer connects, and DoEvents
+            ' keeps the window responsive while it receives.
             StartListen()
         Catch ex As Exception
         End Try
