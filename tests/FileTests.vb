@@ -110,9 +110,18 @@ Public Class FileTests
             Ui(Sub() Unwanted.btnCancel.PerformClick())
             WaitForMessage("确定要取消接收?")
             Assert.True(Unwanted.IsDisposed)
-            ' A receiver waiting for the sender still takes the cancel.
             Dim Folder As String = StartupFile("Received")
             Directory.CreateDirectory(Folder)
+            ' Port 800 held by another program: the receiver says that it failed.
+            Dim Holder As New TcpListener(IPAddress.Parse("127.0.0.2"), 800)
+            Holder.Start()
+            Try
+                Assert.Equal(800, Agree(Other, Offer(Other, 3, "busy.txt", 5), 3, Folder))
+                WaitForMessage("抱歉,文件接收失败...")
+            Finally
+                Holder.Stop()
+            End Try
+            ' A receiver waiting for the sender still takes the cancel.
             Dim Waiting As frmSendFileListener = Offer(Other, 1, "waiting.txt", 5)
             Agree(Other, Waiting, 1, Folder)
             UiLater(Sub() Waiting.btnCancel.PerformClick())
