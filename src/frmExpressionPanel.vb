@@ -76,8 +76,7 @@ Public Class frmExpressionPanel
     Private Sub PictureMouse_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Dim Point As New Point
         ' The images are placed in Panel1, so the mouse is taken relative to Panel1 too.
-        Point.X = Panel1.PointToClient(MousePosition).X
-        Point.Y = Panel1.PointToClient(MousePosition).Y
+        Point = Panel1.PointToClient(MousePosition)
         For I_0 As Byte = 0 To 41
             ' Global image number, so the reported value matches the file name and array slot,
             ' e.g. page 1, cell 3 gives 45.
