@@ -122,9 +122,9 @@ Public Class UserInformationBox
     End Sub
 
     ''' <summary>
-    ''' Runs on MouseDown, whatever its name, for the control and all children.
+    ''' Runs on MouseDown for the control and all children.
     ''' </summary>
-    Private Sub txtMood_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtMood.MouseDown, Me.MouseDown, picPicture.MouseDown, lblText.MouseDown
+    Private Sub UserInformationBox_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtMood.MouseDown, Me.MouseDown, picPicture.MouseDown, lblText.MouseDown
         Me.Focus()
     End Sub
 

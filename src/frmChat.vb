@@ -27,13 +27,13 @@ Public Class frmChat
         End Get
     End Property
     '当窗体关闭时触发
-    Private Sub frmChar_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmChat_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         FormIsOpenFlag = False
     End Sub
 
 #Region "移动窗体"
     '鼠标点击时，记录窗体与鼠标的相对位置，鼠标按下时触发该事件
-    Private Sub frmChar_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub frmChat_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         FormMovePoint.X = e.X '记录当时鼠标位置x坐标
         FormMovePoint.Y = e.Y '记录当时鼠标位置y坐标
 
@@ -44,7 +44,7 @@ Public Class frmChat
     End Sub
 
     '鼠标移动时触发
-    Private Sub frmChar_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub frmChat_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
 
             ' Dragging works only in the Normal state; a maximised or minimised window stays where
@@ -73,7 +73,7 @@ Public Class frmChat
     End Sub
 
     '鼠标释放时触发
-    Private Sub frmChar_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub frmChat_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         Me.FormMoveFlag = False
     End Sub
 #End Region
@@ -148,7 +148,7 @@ Public Class frmChat
 
 
 
-    Private Sub frmChar_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmChat_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         FormIsOpenFlag = True
         '设置工具提示

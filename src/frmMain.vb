@@ -1186,7 +1186,7 @@ QuitUser:
         End Try
 
     End Sub
-    Private Sub frmChar_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub frmMain_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         FormMovePoint.X = e.X
         FormMovePoint.Y = e.Y
         FormMoveLocation.X = Location.X
@@ -1194,7 +1194,7 @@ QuitUser:
         FormMoveFlag = True
     End Sub
 
-    Private Sub frmChar_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub frmMain_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
 
         Try
             If FormMoveFlag And Me.WindowState = FormWindowState.Normal Then
@@ -1215,7 +1215,7 @@ QuitUser:
         End Try
     End Sub
 
-    Private Sub frmChar_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub frmMain_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         FormMoveFlag = False
     End Sub
     Private Sub UserChatBox_DoubleClick()

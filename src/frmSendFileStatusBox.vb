@@ -87,7 +87,7 @@ Public Class frmSendFileStatusBox
     End Property
 #End Region
 #Region "Code and click local form"
-    Private Sub SendFileStatusBox_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSendFileStatusBox_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ToolTip.SetToolTip(lblSendFileName, lblSendFileName.Text)
             ToolTip.SetToolTip(lblSendFileSize, lblSendFileSize.Text)
