@@ -178,9 +178,9 @@ Public Class frmChat
                 strConfig = System.Text.Encoding.Unicode.GetString(bytConfig)
             End If
             If strConfig.Contains("[TextFont&TextColor_Start]") And strConfig.Contains("[TextFont&TextColor_End]") Then
-                Dim TextFontStringLength As String
-                Dim TextFontStringIndex As String = strConfig.IndexOf("[TextFont&TextColor_Start]", 0) + "[TextFont&TextColor_Start]".Length
-                Dim TextFontStringEnd As String = strConfig.IndexOf("[TextFont&TextColor_End]", 0)
+                Dim TextFontStringLength As Integer
+                Dim TextFontStringIndex As Integer = strConfig.IndexOf("[TextFont&TextColor_Start]", 0) + "[TextFont&TextColor_Start]".Length
+                Dim TextFontStringEnd As Integer = strConfig.IndexOf("[TextFont&TextColor_End]", 0)
                 TextFontStringLength = TextFontStringEnd - TextFontStringIndex
                 Dim TextFontString As String = strConfig.Substring(TextFontStringIndex, TextFontStringLength)
                 Dim TextFontArray As String() = TextFontString.Split(";")

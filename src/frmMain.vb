@@ -489,8 +489,8 @@ Public Class frmMain
         Try
             AboutArrayLengthRefresh(0, "Add")
             Dim NicNumber As Byte
-            Dim DiskOfProgramPath As String = ""
-            Dim MaxNetWorkEndNumber As String
+            Dim DefaultNetWork As String = ""
+            Dim NetWorkAddress As String
             Dim ConfigLib As String = Application.StartupPath & "\ConfigLib.dll"
             Dim ConfigLibString As String = ""
             If File.Exists(ConfigLib) Then
@@ -509,24 +509,24 @@ Public Class frmMain
                 End Try
             End If
             If ConfigLibString.Contains("[MainFormConfig_Start]") And ConfigLibString.Contains("[MainFormConfig_End]") Then
-                Dim index As String
-                Dim R As String
-                Dim L1 As String
-                Dim Rasult As String
-                Dim str1() As String
-                index = ConfigLibString.IndexOf("[MainFormConfig_Start]", 0) + "[MainFormConfig_Start]".Length
-                R = ConfigLibString.IndexOf("[MainFormConfig_End]", 0)
-                L1 = R - index
-                Rasult = ConfigLibString.Substring(index, L1)
-                str1 = Rasult.Split(";")
+                Dim ConfigIndexStart As Integer
+                Dim ConfigIndexEnd As Integer
+                Dim ConfigLength As Integer
+                Dim MainFormConfigString As String
+                Dim MainFormConfig() As String
+                ConfigIndexStart = ConfigLibString.IndexOf("[MainFormConfig_Start]", 0) + "[MainFormConfig_Start]".Length
+                ConfigIndexEnd = ConfigLibString.IndexOf("[MainFormConfig_End]", 0)
+                ConfigLength = ConfigIndexEnd - ConfigIndexStart
+                MainFormConfigString = ConfigLibString.Substring(ConfigIndexStart, ConfigLength)
+                MainFormConfig = MainFormConfigString.Split(";")
                 Try
-                    ckbAutoStartup.Checked = CBool(str1(0))
-                    ckbAutoSignIn.Checked = CBool(str1(1))
-                    ckbShowForm.Checked = CBool(str1(2))
-                    DiskOfProgramPath = str1(3)
-                    txtUserNetWork1.Text = str1(4)
-                    txtUserNetWork2.Text = str1(5)
-                    txtUserNetWork3.Text = str1(6)
+                    ckbAutoStartup.Checked = CBool(MainFormConfig(0))
+                    ckbAutoSignIn.Checked = CBool(MainFormConfig(1))
+                    ckbShowForm.Checked = CBool(MainFormConfig(2))
+                    DefaultNetWork = MainFormConfig(3)
+                    txtUserNetWork1.Text = MainFormConfig(4)
+                    txtUserNetWork2.Text = MainFormConfig(5)
+                    txtUserNetWork3.Text = MainFormConfig(6)
                 Catch ex As Exception
                 End Try
             End If
@@ -559,11 +559,11 @@ Public Class frmMain
             NicNumber = Dns.GetHostByName(Dns.GetHostName).AddressList.Length
             If NicNumber > 0 Then
                 For index As Integer = 0 To CByte(NicNumber) - 1
-                    MaxNetWorkEndNumber = Dns.GetHostByName(Dns.GetHostName()).AddressList.GetValue(index).ToString
-                    cmbMyNetWorkList.Items.Add(MaxNetWorkEndNumber)
-                    If MaxNetWorkEndNumber.Contains("192.168.") Then
+                    NetWorkAddress = Dns.GetHostByName(Dns.GetHostName()).AddressList.GetValue(index).ToString
+                    cmbMyNetWorkList.Items.Add(NetWorkAddress)
+                    If NetWorkAddress.Contains("192.168.") Then
                         If txtUserNetWork1.Text <> "" Then
-                            If CInt(MaxNetWorkEndNumber.Substring(8, MaxNetWorkEndNumber.LastIndexOf(".") - 7)) < CInt(txtUserNetWork1.Text.Substring(8, txtUserNetWork1.Text.LastIndexOf(".") - 7)) Then
+                            If CInt(NetWorkAddress.Substring(8, NetWorkAddress.LastIndexOf(".") - 7)) < CInt(txtUserNetWork1.Text.Substring(8, txtUserNetWork1.Text.LastIndexOf(".") - 7)) Then
                                 cmbMyNetWorkList.SelectedIndex = index
                             End If
                         Else
@@ -581,9 +581,9 @@ Public Class frmMain
             txtPassWord.Focus()
             If ckbAutoSignIn.Checked Then
                 Dim DefaultLoginNetWork As Boolean = False
-                If cmbMyNetWorkList.Text <> DiskOfProgramPath Then
+                If cmbMyNetWorkList.Text <> DefaultNetWork Then
                     For index As Byte = 0 To CByte(cmbMyNetWorkList.Items.Count - 1)
-                        If cmbMyNetWorkList.Items.Item(index) = DiskOfProgramPath Then
+                        If cmbMyNetWorkList.Items.Item(index) = DefaultNetWork Then
                             cmbMyNetWorkList.SelectedIndex = index
                             DefaultLoginNetWork = True
                             Exit For
