@@ -67,7 +67,7 @@ Public Class frmMain
     Public Sub Delay(ByVal i As Integer)
         Dim TimeFirst As Long = timeGetTime()
         Dim TimeNow As Long = 0
-        While TimeNow < i * 1
+        While TimeNow < i
             TimeNow = timeGetTime() - TimeFirst
             Application.DoEvents()
         End While

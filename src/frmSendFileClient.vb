@@ -21,7 +21,7 @@ Public Class frmSendFileClient
         Dim s As Long = timeGetTime()
         Dim num As Long
 
-        Do While num < i * 1
+        Do While num < i
             num = timeGetTime() - s
             System.Windows.Forms.Application.DoEvents()
         Loop
@@ -96,9 +96,9 @@ Public Class frmSendFileClient
             ' The threshold is decimal but the divisor is 1024. Example: 500,000 shows as
             ' 488.28kB.
             If value < 1000000 Then
-                lblSize.Text = "文件大小:" & CDbl_2bit(value / 1024) & "kB"
+                lblSize.Text = "文件大小:" & CutToTwoDecimals(value / 1024) & "kB"
             Else
-                lblSize.Text = "文件大小:" & CDbl_2bit(value / 1024 / 1024) & "MB"
+                lblSize.Text = "文件大小:" & CutToTwoDecimals(value / 1024 / 1024) & "MB"
             End If
         End Set
     End Property
@@ -147,15 +147,15 @@ Public Class frmSendFileClient
     Dim fs As FileStream
     Dim bytesToSend() As Byte
     Dim FileChunkReadFlag() As Boolean
-    Dim numBytesRead As ULong = Nothing
+    Dim numBytesRead As ULong = 0
     Dim SendFirstStartUp As Boolean = False
     Private Sub FileChunkRead_Sub()
         Try
             ' Three 10,000,000-byte slots in bytesToSend form a ring shared with SendStart. A
             ' slot's flag is True once it is filled, and False once SendStart has sent it. Each
             ' round covers 30,000,000 bytes, so a 25,000,000-byte file runs one round.
-            For ProcessCoun As ULong = 0 To CULng(fs.Length \ FileChunkSize \ 3)
-                Dim FileLocation As ULong = ProcessCoun * FileChunkSize * 3
+            For ProcessCount As ULong = 0 To CULng(fs.Length \ FileChunkSize \ 3)
+                Dim FileLocation As ULong = ProcessCount * FileChunkSize * 3
                 fs.Seek(FileLocation, SeekOrigin.Begin)
                 ' Waits for SendStart to clear the slot before overwriting it. A send that stopped
                 ' early has disposed the form, and reading stops too.
@@ -234,24 +234,24 @@ Public Class frmSendFileClient
                 pgbProgressBar.Maximum = fs.Length \ ProgressScale
                 Dim numBytesSend As ULong = 0
                 Try
-                    ReDim bytesToSend(30000000 - 1)
+                    ReDim bytesToSend(FileChunkSize * 3 - 1)
                     ReDim FileChunkReadFlag(3)
                     FileChunkRead_Thread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf FileChunkRead_Sub))
                     FileChunkRead_Thread.Priority = Threading.ThreadPriority.Highest
                     FileChunkRead_Thread.Start()
                     Dim Fore_Second As Integer = 0
                     Dim Now_Second As Integer = 0
-                    Dim SendSpeedSeconds As Integer = Nothing
+                    Dim SendSpeedSeconds As Integer = 0
                     Fore_Second = Now.Second
-                    For ProcessCoun As ULong = 0 To CULng(fs.Length \ FileChunkSize \ 3)
-                        Dim FileLocation As ULong = ProcessCoun * FileChunkSize * 3
+                    For ProcessCount As ULong = 0 To CULng(fs.Length \ FileChunkSize \ 3)
+                        Dim FileLocation As ULong = ProcessCount * FileChunkSize * 3
                         For BufferCount As Byte = 0 To 2
                             Dim MoveReadLocation As UInteger = BufferCount * FileChunkSize
                             ' Waits for the reader to fill this slot.
                             Do Until FileChunkReadFlag(BufferCount) = True
                                 Application.DoEvents()
                                 If Me.IsDisposed Then Exit Sub
-                                lblStatus.Text = "已发送:" & CDbl_2bit(numBytesSend / 1024 / 1024) & "MB" & " >请稍后,正在加速读入文件>>>"
+                                lblStatus.Text = "已发送:" & CutToTwoDecimals(numBytesSend / 1024 / 1024) & "MB" & " >请稍后,正在加速读入文件>>>"
                             Loop
                             If fs.Length - FileLocation - MoveReadLocation > FileChunkSize Then
                                 Try
@@ -275,23 +275,21 @@ Public Class frmSendFileClient
                                 End Try
                                 ' When the whole file has been sent, this leaves the whole send loop
                                 ' and goes to the completion message.
-                                Select Case numBytesSend <> fs.Length
-                                    Case True
-                                    Case False
-                                        Exit Try
-                                End Select
+                                If numBytesSend = fs.Length Then
+                                    Exit Try
+                                End If
                             Else
                                 Try
                                     ' Bytes from this slot's offset to the end of the shrunk
                                     ' buffer.
-                                    Dim SendYY As ULong = bytesToSend.Length - MoveReadLocation
-                                    For i As ULong = 0 To SendYY \ sendbyte
-                                        If SendYY - i * sendbyte > sendbyte Then
+                                    Dim SlotBytes As ULong = bytesToSend.Length - MoveReadLocation
+                                    For i As ULong = 0 To SlotBytes \ sendbyte
+                                        If SlotBytes - i * sendbyte > sendbyte Then
                                             SendStream.Write(bytesToSend, i * sendbyte + MoveReadLocation, sendbyte)
                                             numBytesSend += sendbyte
                                         Else
-                                            SendStream.Write(bytesToSend, i * sendbyte + MoveReadLocation, SendYY - i * sendbyte)
-                                            numBytesSend += SendYY - i * sendbyte
+                                            SendStream.Write(bytesToSend, i * sendbyte + MoveReadLocation, SlotBytes - i * sendbyte)
+                                            numBytesSend += SlotBytes - i * sendbyte
                                         End If
                                         pgbProgressBar.Value = numBytesSend \ ProgressScale
                                     Next
@@ -318,11 +316,11 @@ Public Class frmSendFileClient
                                 _FileSendSpeed = numBytesSend - _FileSendSpeed_Fore
                                 _FileSendSpeed_Fore = numBytesSend
                                 If numBytesSend < 1000000 Then
-                                    lblStatus.Text = "已发送:" & CDbl_2bit(numBytesSend / 1024) & "kB" & "      速度:" & CDbl_2bit(_FileSendSpeed / 1024 / SendSpeedSeconds) & "kB/秒"
+                                    lblStatus.Text = "已发送:" & CutToTwoDecimals(numBytesSend / 1024) & "kB" & "      速度:" & CutToTwoDecimals(_FileSendSpeed / 1024 / SendSpeedSeconds) & "kB/秒"
                                 Else
-                                    lblStatus.Text = "已发送:" & CDbl_2bit(numBytesSend / 1024 / 1024) & "MB" & "      速度:" & CDbl_2bit(_FileSendSpeed / 1024 / 1024 / SendSpeedSeconds) & "MB/秒"
+                                    lblStatus.Text = "已发送:" & CutToTwoDecimals(numBytesSend / 1024 / 1024) & "MB" & "      速度:" & CutToTwoDecimals(_FileSendSpeed / 1024 / 1024 / SendSpeedSeconds) & "MB/秒"
                                 End If
-                                SendSpeedSeconds = Nothing
+                                SendSpeedSeconds = 0
                                 Application.DoEvents()
                             End If
                         Next
@@ -332,9 +330,9 @@ Public Class frmSendFileClient
                     Call Me.Dispose()
                 End Try
                 If numBytesSend < 1000000 Then
-                    lblStatus.Text = "发送完成,总发送:" & CDbl_2bit(numBytesSend / 1024) & "kB"
+                    lblStatus.Text = "发送完成,总发送:" & CutToTwoDecimals(numBytesSend / 1024) & "kB"
                 ElseIf numBytesSend > 999999 Then
-                    lblStatus.Text = "发送完成,总发送:" & CDbl_2bit(numBytesSend / 1024 / 1024) & "MB"
+                    lblStatus.Text = "发送完成,总发送:" & CutToTwoDecimals(numBytesSend / 1024 / 1024) & "MB"
                 End If
                 pgbProgressBar.Value = pgbProgressBar.Maximum
                 ' The button text decides what btnCancel_Click does.
@@ -398,7 +396,7 @@ Public Class frmSendFileClient
     ''' Truncates to at most two decimals, without rounding. Example: "1234.5678" becomes "1234.56".
     ''' The check looks only for ".", so text that has no "." is returned unchanged.
     ''' </summary>
-    Private Function CDbl_2bit(ByVal str As String)
+    Private Function CutToTwoDecimals(ByVal str As String)
         If str.Contains(".") Then
             Return str.Substring(0, str.IndexOf(".")) & str.Substring(str.IndexOf("."), Math.Min(3, str.Length - str.IndexOf(".")))
         Else

@@ -110,9 +110,9 @@ Public Class frmSendFileListener
             ' The unit switches at 1,000,000 bytes but divides by 1024. For example, 999,999 bytes
             ' shows as 976.56kB, while 1,000,000 bytes shows as 0.95MB.
             If TotalBytes < 1000000 Then
-                Return "已接收:" & CDbl_2bit((TotalBytes / 1024).ToString) & "kB" & "      速度:" & CDbl_2bit((_FileReceiveSpeed / 1024).ToString) & "kB/s"
+                Return "已接收:" & CutToTwoDecimals((TotalBytes / 1024).ToString) & "kB" & "      速度:" & CutToTwoDecimals((_FileReceiveSpeed / 1024).ToString) & "kB/s"
             Else
-                Return "已接收:" & CDbl_2bit((TotalBytes / 1024 / 1024).ToString) & "MB" & "      速度:" & CDbl_2bit((_FileReceiveSpeed / 1024 / 1024).ToString) & "MB/s"
+                Return "已接收:" & CutToTwoDecimals((TotalBytes / 1024 / 1024).ToString) & "MB" & "      速度:" & CutToTwoDecimals((_FileReceiveSpeed / 1024 / 1024).ToString) & "MB/s"
             End If
         End Get
     End Property
@@ -145,9 +145,9 @@ Public Class frmSendFileListener
         Set(ByVal value As UInt64)
             _FileSize = value
             If _FileSize < 1000000 Then
-                lblSize.Text = "文件大小:" & CDbl_2bit((_FileSize / 1024).ToString) & "kB"
+                lblSize.Text = "文件大小:" & CutToTwoDecimals((_FileSize / 1024).ToString) & "kB"
             Else
-                lblSize.Text = "文件大小:" & CDbl_2bit((_FileSize / 1024 / 1024).ToString) & "MB"
+                lblSize.Text = "文件大小:" & CutToTwoDecimals((_FileSize / 1024 / 1024).ToString) & "MB"
             End If
         End Set
     End Property
@@ -219,7 +219,7 @@ Public Class frmSendFileListener
 
             TcpStream = FileTcpClient.GetStream
             ' Create starts the file empty, whether or not it was there before.
-            Dim FileStreamsize As New FileStream(_FileOutPath, FileMode.Create, FileAccess.Write)
+            Dim FileOutStream As New FileStream(_FileOutPath, FileMode.Create, FileAccess.Write)
             ' ReDim with an upper bound n gives n + 1 elements, but reads only fill the first n.
             ReDim Buf(FileTcpClient.ReceiveBufferSize)
 
@@ -228,40 +228,41 @@ Public Class frmSendFileListener
             Dim ProgressScale As UInt64 = _FileSize \ Integer.MaxValue + 1UL
             pgbProgressBar.Maximum = _FileSize \ ProgressScale
 
-            Dim bFlag As Boolean = False
-            Dim i As Integer = 0
-            Dim SpendTime As Integer = 0
-            Dim BackTime As Integer = 0
-            SpendTime = Now.Second
+            Dim ReceiveDone As Boolean = False
+            Dim ReceiveSpeedSeconds As Integer = 0
+            Dim Fore_Second As Integer = 0
+            Dim Now_Second As Integer = 0
+            Fore_Second = Now.Second
             Do
                 Try
                     BytesRead = TcpStream.Read(Buf, 0, Buf.Length)
                     If BytesRead > 0 Then
-                        FileStreamsize.Write(Buf, 0, BytesRead)
+                        FileOutStream.Write(Buf, 0, BytesRead)
                         TotalBytes += BytesRead
-                        BackTime = Now.Second
+                        Now_Second = Now.Second
                         ' This gets the elapsed seconds from Now.Second, which wraps at each
-                        ' minute. For example, going from SpendTime 58 to BackTime 1 gives i = 1 +
-                        ' 60 - 58 = 3.
-                        If BackTime > SpendTime Then
-                            i = BackTime - SpendTime
-                        ElseIf BackTime < SpendTime Then
-                            i = BackTime + 60 - SpendTime
+                        ' minute. For example, going from Fore_Second 58 to Now_Second 1 gives
+                        ' ReceiveSpeedSeconds = 1 + 60 - 58 = 3.
+                        If Now_Second > Fore_Second Then
+                            ReceiveSpeedSeconds = Now_Second - Fore_Second
+                        ElseIf Now_Second < Fore_Second Then
+                            ReceiveSpeedSeconds = Now_Second + 60 - Fore_Second
                         End If
-                        ' Speed and status only update once a second boundary has passed. i is
-                        ' reset afterwards so the next read does not reuse the old interval.
-                        If i > 0 Then
-                            SpendTime = Now.Second
-                            ' These are the bytes received since the last update, divided by i
-                            ' below to get a per-second rate.
+                        ' Speed and status only update once a second boundary has passed.
+                        ' ReceiveSpeedSeconds is reset afterwards so the next read does not reuse
+                        ' the old interval.
+                        If ReceiveSpeedSeconds > 0 Then
+                            Fore_Second = Now.Second
+                            ' These are the bytes received since the last update, divided by
+                            ' ReceiveSpeedSeconds below to get a per-second rate.
                             _FileReceiveSpeed = TotalBytes - _FileReceiveSpeed_Fore
                             _FileReceiveSpeed_Fore = TotalBytes
                             If TotalBytes < 1000000 Then
-                                lblStatus.Text = "已接收:" & CDbl_2bit((TotalBytes / 1024).ToString) & "kB" & "      速度:" & CDbl_2bit((_FileReceiveSpeed / 1024 / i).ToString) & "kB/秒"
+                                lblStatus.Text = "已接收:" & CutToTwoDecimals((TotalBytes / 1024).ToString) & "kB" & "      速度:" & CutToTwoDecimals((_FileReceiveSpeed / 1024 / ReceiveSpeedSeconds).ToString) & "kB/秒"
                             Else
-                                lblStatus.Text = "已接收:" & CDbl_2bit((TotalBytes / 1024 / 1024).ToString) & "MB" & "      速度:" & CDbl_2bit((_FileReceiveSpeed / 1024 / 1024 / i).ToString) & "MB/秒"
+                                lblStatus.Text = "已接收:" & CutToTwoDecimals((TotalBytes / 1024 / 1024).ToString) & "MB" & "      速度:" & CutToTwoDecimals((_FileReceiveSpeed / 1024 / 1024 / ReceiveSpeedSeconds).ToString) & "MB/秒"
                             End If
-                            i = 0
+                            ReceiveSpeedSeconds = 0
                             Application.DoEvents()
                         End If
                     Else
@@ -274,7 +275,7 @@ Public Class frmSendFileListener
                     Application.DoEvents()
                     ' Receiving counts as complete once TotalBytes reaches _FileSize.
                     If TotalBytes >= _FileSize Then
-                        bFlag = True
+                        ReceiveDone = True
                         tmrStartReceive.Enabled = False
                         ' This becomes True when the data is complete, before the streams and
                         ' socket are closed.
@@ -284,7 +285,7 @@ Public Class frmSendFileListener
                     ' CancelFileReceive or by a closed connection. It is checked after every read.
                     If _CancelFileReceive = True Then
                         Try
-                            FileStreamsize.Close()
+                            FileOutStream.Close()
                             FileTcpClient.Close()
                             FileListener.Stop()
                             Me.Dispose()
@@ -296,7 +297,7 @@ Public Class frmSendFileListener
                     End If
                 Catch ex As Exception
                     Try
-                        FileStreamsize.Close()
+                        FileOutStream.Close()
                         FileTcpClient.Close()
                         FileListener.Stop()
                     Catch
@@ -304,16 +305,16 @@ Public Class frmSendFileListener
                     Me.Dispose()
                     Exit Sub
                 End Try
-            Loop Until bFlag = True
+            Loop Until ReceiveDone = True
             pgbProgressBar.Value = pgbProgressBar.Maximum
             If TotalBytes < 1000000 Then
-                lblStatus.Text = "接收完成,总收到:" & CDbl_2bit((TotalBytes / 1024).ToString) & "kB"
+                lblStatus.Text = "接收完成,总收到:" & CutToTwoDecimals((TotalBytes / 1024).ToString) & "kB"
             ElseIf TotalBytes > 999999 Then
-                lblStatus.Text = "接收完成,总收到:" & CDbl_2bit((TotalBytes / 1024 / 1024).ToString) & "MB"
+                lblStatus.Text = "接收完成,总收到:" & CutToTwoDecimals((TotalBytes / 1024 / 1024).ToString) & "MB"
             End If
             btnCancel.Text = "完成"
             Try
-                FileStreamsize.Close()
+                FileOutStream.Close()
                 FileTcpClient.Close()
                 FileListener.Stop()
             Catch ex As Exception
@@ -373,9 +374,9 @@ Public Class frmSendFileListener
                 ' second listener.
                 tmrStartReceive.Enabled = False
                 If _FileSize < 1000000 Then
-                    lblSize.Text = "文件大小:" & CDbl_2bit((_FileSize / 1024).ToString) & "kB"
+                    lblSize.Text = "文件大小:" & CutToTwoDecimals((_FileSize / 1024).ToString) & "kB"
                 ElseIf _FileSize > 999999 Then
-                    lblSize.Text = "文件大小:" & CDbl_2bit((_FileSize / 1024 / 1024).ToString) & "MB"
+                    lblSize.Text = "文件大小:" & CutToTwoDecimals((_FileSize / 1024 / 1024).ToString) & "MB"
                 End If
             Catch ex As Exception
             End Try
@@ -390,7 +391,7 @@ Public Class frmSendFileListener
     ''' This truncates (does not round) to at most two decimals. For example, "976.5615" becomes
     ''' "976.56", and text without a dot is returned unchanged.
     ''' </summary>
-    Private Function CDbl_2bit(ByVal str As String)
+    Private Function CutToTwoDecimals(ByVal str As String)
         If str.Contains(".") = True Then
             Return str.Substring(0, str.IndexOf(".")) & str.Substring(str.IndexOf("."), Math.Min(3, str.Length - str.IndexOf(".")))
         Else
