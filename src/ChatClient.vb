@@ -21,9 +21,7 @@ Public Class ChatClient
 
     Public Sub New(ByVal Client As System.Net.Sockets.TcpClient)
         Me._Client = Client
-        Dim strEndPoint As String
-        strEndPoint = Client.Client.RemoteEndPoint.ToString
-        _ClientIP = strEndPoint
+        _ClientIP = Client.Client.RemoteEndPoint.ToString
         ChatClient.AllClients.Add(_ClientIP, Me)
 
         ReDim Data(_Client.ReceiveBufferSize)

@@ -58,10 +58,10 @@ Public Class SendFileStatusBox
             Me.ToolTip.SetToolTip(Me.lblSendFileSize, Me.lblSendFileSize.Text)
             Me.ToolTip.SetToolTip(Me.btnSendFileCancel, "取消接收")
             Me.ToolTip.SetToolTip(Me.btnSendFileOK, "同意接收")
-            Dim MetmpString As String = (Me.pgbFileSendProgressBar.Value / Me.pgbFileSendProgressBar.Maximum * 100).ToString
+            Dim PercentString As String = (Me.pgbFileSendProgressBar.Value / Me.pgbFileSendProgressBar.Maximum * 100).ToString
             ' Truncates rather than rounds: 37 of 200 gives 18.5, shown as 18.
-            If MetmpString.IndexOf(".") >= 0 Then MetmpString = MetmpString.Substring(0, MetmpString.IndexOf("."))
-            Me.ToolTip.SetToolTip(Me.pgbFileSendProgressBar, "已处理百分之:" & MetmpString)
+            If PercentString.IndexOf(".") >= 0 Then PercentString = PercentString.Substring(0, PercentString.IndexOf("."))
+            Me.ToolTip.SetToolTip(Me.pgbFileSendProgressBar, "已处理百分之:" & PercentString)
         Catch ex As Exception
         End Try
     End Sub

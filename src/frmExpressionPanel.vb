@@ -14,10 +14,6 @@ Public Class frmExpressionPanel
     Private Sub ExpressionPanel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Try
             Dim G As Graphics = e.Graphics
-            Dim R As Integer = Int(220 * Rnd() + 100)
-            Dim Color_R As Integer = Int(250 * Rnd() + 1)
-            Dim Color_G As Integer = Int(250 * Rnd() + 1)
-            Dim Color_B As Integer = Int(250 * Rnd() + 1)
             ' The form has no border, so a 4-pixel frame is drawn along its edges.
             Dim p As New Pen(Color.FromArgb(210, 250, 10, 20), 4)
             G.DrawLine(p, 0, 0, Me.Width - 1, 0)
@@ -47,15 +43,15 @@ Public Class frmExpressionPanel
 
         End Try
         Dim FilePath As String = System.Windows.Forms.Application.StartupPath
-        For I_1 As Byte = 0 To 5
+        For Row As Byte = 0 To 5
 
-            For I_0 As Byte = 0 To 6
+            For Column As Byte = 0 To 6
                 ImageList(PageImageCount) = New PictureBox
                 ImageList(PageImageCount).SizeMode = PictureBoxSizeMode.StretchImage
                 ImageList(PageImageCount).Width = 40
                 ImageList(PageImageCount).Height = 40
                 ' Seven columns by six rows of 40-pixel cells fill 280 by 240, which fits Panel1.
-                ImageList(PageImageCount).Location = New Point(I_0 * ImageList(PageImageCount).Width, I_1 * ImageList(PageImageCount).Height)
+                ImageList(PageImageCount).Location = New Point(Column * ImageList(PageImageCount).Width, Row * ImageList(PageImageCount).Height)
                 Panel1.Controls.Add(ImageList(PageImageCount))
                 ImageList(PageImageCount).BackColor = Color.White
                 AddHandler ImageList(PageImageCount).MouseClick, AddressOf PictureMouse_Click
@@ -74,15 +70,14 @@ Public Class frmExpressionPanel
         Next
     End Sub
     Private Sub PictureMouse_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        Dim Point As New Point
         ' The images are placed in Panel1, so the mouse is taken relative to Panel1 too.
-        Point = Panel1.PointToClient(MousePosition)
-        For I_0 As Byte = 0 To 41
+        Dim MousePoint As Point = Panel1.PointToClient(MousePosition)
+        For Cell As Byte = 0 To 41
             ' Global image number, so the reported value matches the file name and array slot,
             ' e.g. page 1, cell 3 gives 45.
-            Dim I As UShort = ((_PageCount * 42) + I_0)
-            If Point.X > ImageList(I).Location.X And Point.X < ImageList(I).Width + ImageList(I).Location.X And Point.Y > ImageList(I).Location.Y And Point.Y < ImageList(I).Width + ImageList(I).Location.Y Then
-                RaiseEvent e_PictureMouse_Click(CUShort(I))
+            Dim ImageIndex As UShort = ((_PageCount * 42) + Cell)
+            If MousePoint.X > ImageList(ImageIndex).Location.X And MousePoint.X < ImageList(ImageIndex).Width + ImageList(ImageIndex).Location.X And MousePoint.Y > ImageList(ImageIndex).Location.Y And MousePoint.Y < ImageList(ImageIndex).Width + ImageList(ImageIndex).Location.Y Then
+                RaiseEvent e_PictureMouse_Click(ImageIndex)
                 Me.Close()
             End If
 

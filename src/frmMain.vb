@@ -411,7 +411,7 @@ Public Class frmMain
             UsersInformationList(0).PortNo = LestenerPortNo
             Dim MyNetWorktest As Ping
             MyNetWorktest = New Ping
-            If MyNetWorktest.Send(UsersInformationList(0).PortIP, 200).Status.ToString = "Success" Then
+            If MyNetWorktest.Send(UsersInformationList(0).PortIP, 200).Status = IPStatus.Success Then
             Else
                 MsgBox("你的网络异常,请检查你的网络情况")
                 If ckbAutoSignIn.Checked Then
@@ -456,10 +456,8 @@ Public Class frmMain
             BeginRefreshUser.Start()
             '设置初始用户信息
             PanelStartup.Visible = False
-            Dim UserChatPlace As UserInformationBox
-            UserChatPlace = New UserInformationBox()
             UserChatBoxDefineList(0) = True
-            UserChatBoxList(0) = UserChatPlace
+            UserChatBoxList(0) = New UserInformationBox()
             PanelUserList.Location = New Point(0, 0)
             PanelUserList.Visible = True
             VScrollBar.Visible = False
@@ -558,7 +556,7 @@ Public Class frmMain
             End Try
             NicNumber = Dns.GetHostByName(Dns.GetHostName).AddressList.Length
             If NicNumber > 0 Then
-                For index As Integer = 0 To CByte(NicNumber) - 1
+                For index As Integer = 0 To NicNumber - 1
                     NetWorkAddress = Dns.GetHostByName(Dns.GetHostName()).AddressList.GetValue(index).ToString
                     cmbMyNetWorkList.Items.Add(NetWorkAddress)
                     If NetWorkAddress.Contains("192.168.") Then
@@ -617,7 +615,7 @@ Public Class frmMain
             Dim OneIsOpened As Boolean = False
             Dim OldProcess As Process
             For Each Processme In pcsVar
-                If Processme.ProcessName.ToString = "FennoZo" Then
+                If Processme.ProcessName = "FennoZo" Then
                     If OneIsOpened Then
                         If MsgBox("本软件已在当前系统下打开,为确保本软件的正常工作," & vbLf _
                                       & "本软件在同一系统下同一时刻只能同时运行一个.要强" & vbLf _
@@ -659,14 +657,12 @@ Public Class frmMain
 #Region "刷新在线用户"
     Private Sub RefreshOnlineUser()
         Try
-            Dim MyInformationS As String
             Try
                 UserChatClientList(0) = New TcpClient()
                 UserChatClientList(0).Connect(UsersInformationList(0).PortIP, UsersInformationList(0).PortNo)
                 ReDim UserChatClientData(UserChatClientList(0).ReceiveBufferSize - 1)
                 UserChatClientList(0).GetStream.BeginRead(UserChatClientData, 0, UserChatClientList(0).ReceiveBufferSize, AddressOf ChatReceiveMessage, Nothing) '开始监听信息,一有信息,自动进入回调
-                MyInformationS = UsersInformationList(0).Name
-                ChatSendMessage("[MessageSendStart][UserSendStart]" & MyInformationS & "[UserSendEnd][SendMatterStart][JoinMySelf][SendMatterEnd][MessageSendEnd]", 0) '向自身IP发一个空[JoinMySelf],目的是尽快激活第一个链接
+                ChatSendMessage("[MessageSendStart][UserSendStart]" & UsersInformationList(0).Name & "[UserSendEnd][SendMatterStart][JoinMySelf][SendMatterEnd][MessageSendEnd]", 0) '向自身IP发一个空[JoinMySelf],目的是尽快激活第一个链接
             Catch
             End Try
             '搜索我在线的其它会员
@@ -705,7 +701,7 @@ Public Class frmMain
             If SearchUserIPstr = UsersInformationList(0).PortIP Then Exit Sub
             Dim UserPingFlag As Boolean = False
             Try
-                If MyNetWorktest.Send(SearchUserIPstr, 200).Status.ToString = "Success" Then
+                If MyNetWorktest.Send(SearchUserIPstr, 200).Status = IPStatus.Success Then
                     UserPingFlag = True
                 End If
                 Application.DoEvents()
@@ -725,21 +721,16 @@ Public Class frmMain
                 End Try
             End If
             If UserConnectFlag Then
-                Dim MyInformationU = UsersInformationList(0).Name & "," & UsersInformationList(0).PortIP
-                Dim MyInformationJ = SearchUserIPstr
+                Dim SendFrom As String = UsersInformationList(0).Name & "," & UsersInformationList(0).PortIP
                 Dim SendData() As Byte
                 Dim UserChatSearchOnline As NetworkStream
                 SyncLock UserChatClientI.GetStream
                     UserChatSearchOnline = UserChatClientI.GetStream()
                 End SyncLock
-                SendData = System.Text.Encoding.Unicode.GetBytes("[MessageSendStart][UserSendStart]" & MyInformationU & "[UserSendEnd][UserReceiveStart]" & MyInformationJ _
+                SendData = System.Text.Encoding.Unicode.GetBytes("[MessageSendStart][UserSendStart]" & SendFrom & "[UserSendEnd][UserReceiveStart]" & SearchUserIPstr _
                & "[UserReceiveEnd][SendMatterStart][UserJoin][SendMatterEnd][MessageSendEnd]")
                 UserChatSearchOnline.Write(SendData, 0, SendData.Length)
                 UserChatSearchOnline.Flush()
-                Try
-
-                Catch
-                End Try
             End If
             Try
                 '关闭连接
@@ -776,13 +767,13 @@ Public Class frmMain
         Try
             If UserChatClientList(User).Connected Then
                 Dim SendData() As Byte
-                Dim UserChatSearchMe As NetworkStream
+                Dim UserChatStream As NetworkStream
                 SyncLock UserChatClientList(User).GetStream
-                    UserChatSearchMe = UserChatClientList(User).GetStream()
+                    UserChatStream = UserChatClientList(User).GetStream()
                 End SyncLock
                 SendData = System.Text.Encoding.Unicode.GetBytes(Message)
-                UserChatSearchMe.Write(SendData, 0, SendData.Length)
-                UserChatSearchMe.Flush()
+                UserChatStream.Write(SendData, 0, SendData.Length)
+                UserChatStream.Flush()
             Else ''Connected==False
                 ErrorFlag = 1
             End If
@@ -925,7 +916,7 @@ ContinueReceData:
             Dim UserReceiveFromTo() As String
             Dim UserSendFromTo() As String
             Dim IndexStart, IndexEnd, Length As Int32
-            Dim TalkHexdata As String
+            Dim TalkData As String
             Dim ByteDatas() As Byte
             Dim ByteDatastream As MemoryStream
             Dim Binaries As UInt64
@@ -949,8 +940,8 @@ ContinueReceData:
                         IndexStart = MessageTalk.IndexOf("[UserTalkStart]") + "[UserTalkStart]".Length
                         IndexEnd = MessageTalk.IndexOf("[UserTalkEnd]")
                         Length = IndexEnd - IndexStart
-                        TalkHexdata = MessageTalk.Substring(IndexStart, Length)
-                        ByteDatas = System.Text.Encoding.Unicode.GetBytes(TalkHexdata)
+                        TalkData = MessageTalk.Substring(IndexStart, Length)
+                        ByteDatas = System.Text.Encoding.Unicode.GetBytes(TalkData)
                         For Binaries = 0 To ByteDatas.Length - 1
                             ByteDatas(IndexUserList) = ByteDatas(IndexUserList) Xor 168
                         Next Binaries
@@ -961,7 +952,6 @@ ContinueReceData:
                         ByteDatastream.Write(ByteDatas, 0, ByteDatas.Length)
                         ByteDatastream.Position = 0
                         RichChatTextBox = New ChatRichTextBox
-                        Dim TextLength As Integer = TalkHexdata.Length
                         RichChatTextBox.LoadFile(ByteDatastream, RichTextBoxStreamType.RichText)
                         RichChatTextBox.SelectAll()
                         UserChatFormList(IndexUserList).rtxtReceive.SelectionColor = Color.DeepSkyBlue
@@ -1076,13 +1066,12 @@ ContinueReceData:
                     End If
                     UsersInformationList(UserListIndex).Name = SendReceiveFromTo(0)
                     UsersInformationList(UserListIndex).PortIP = SendReceiveFromTo(1)
-                    UsersInformationList(UserListIndex).PortNo = "888"
+                    UsersInformationList(UserListIndex).PortNo = LestenerPortNo
                     UsersInformationList(UserListIndex).Age = 18
                     UsersInformationList(UserListIndex).Gender = "女"
                     UsersInformationList(UserListIndex).Department = "工程"
                     UsersInformationList(UserListIndex).Picture = My.Resources.IceOnLine_jpg
-                    Dim UserChatBoxListI As UserInformationBox = New UserInformationBox
-                    UserChatBoxList(UserListIndex) = UserChatBoxListI
+                    UserChatBoxList(UserListIndex) = New UserInformationBox
                     UserChatBoxDefineList(UserListIndex) = True
                     UserChatBoxList(UserListIndex).LabelText = UsersInformationList(UserListIndex).Name
                     UserChatBoxList(UserListIndex).OnLineColor = True
@@ -1102,7 +1091,7 @@ UserListDispose:
                         Dim SendTo As String = UsersInformationList(UserListIndex).Name & "," & UsersInformationList(UserListIndex).PortIP
                         For i As Byte = 0 To 2
                             If Me.ChatSendMessage("[MessageSendStart][UserSendStart]" & SendFrom & "[UserSendEnd][UserReceiveStart]" & SendTo & _
-                          "[UserReceiveEnd][SendMatterStart][UserJoinOk][SendMatterEnd][MessageSendEnd]", UserListIndex) = False Then
+                          "[UserReceiveEnd][SendMatterStart][UserJoinOk][SendMatterEnd][MessageSendEnd]", UserListIndex) = 0 Then
                                 GoTo QuitUser
                             End If
                         Next i
@@ -1555,11 +1544,9 @@ QuitUser:
                     Try
                         Dim MessageStream As MemoryStream = New MemoryStream()
                         Dim MessageData() As Byte
-                        Dim SendData() As Byte
                         UserChatFormList(Index).rtxtSend.SaveFile(MessageStream, RichTextBoxStreamType.RichText)
                         MessageStream.Position = 0
                         ReDim MessageData(MessageStream.Length - 1)
-                        ReDim SendData(MessageStream.Length - 1)
                         MessageStream.Read(MessageData, 0, MessageStream.Length)
                         Dim AddBit As Boolean = False
                         If MessageData.Length Mod 2 <> 0 Then
@@ -1571,18 +1558,16 @@ QuitUser:
                             MessageData(Index) = MessageData(Index) Xor 168
                         Next j
                         Dim SendStr As String = System.Text.Encoding.Unicode.GetString(MessageData)
-                        SendData = System.Text.Encoding.Unicode.GetBytes(SendStr)
-                        Dim SendDataLength As Integer = SendStr.Length
                         Dim SendFrom As String = UsersInformationList(0).Name & "," & UsersInformationList(0).PortIP
                         Dim SendTo As String = UsersInformationList(Index).Name & "," & UsersInformationList(Index).PortIP
                         Dim SendDataResult As Byte = 0
                         If AddBit Then
-                            SendDataResult = CByte(ChatSendMessage("[MessageSendStart][UserSendStart]" & SendFrom & "[UserSendEnd][UserReceiveStart]" & SendTo & _
+                            SendDataResult = ChatSendMessage("[MessageSendStart][UserSendStart]" & SendFrom & "[UserSendEnd][UserReceiveStart]" & SendTo & _
                                   "[UserReceiveEnd][SendMatterStart][UserTalkStart]" & SendStr & "[UserTalkEnd][SendMatterEnd][SendMessageAddOneBit][MessageSendEnd]", _
-                                   Index))
+                                   Index)
                         Else
-                            SendDataResult = CByte(ChatSendMessage("[MessageSendStart][UserSendStart]" & SendFrom & "[UserSendEnd][UserReceiveStart]" & SendTo & _
-                            "[UserReceiveEnd][SendMatterStart][UserTalkStart]" & SendStr & "[UserTalkEnd][SendMatterEnd][MessageSendEnd]", Index))
+                            SendDataResult = ChatSendMessage("[MessageSendStart][UserSendStart]" & SendFrom & "[UserSendEnd][UserReceiveStart]" & SendTo & _
+                            "[UserReceiveEnd][SendMatterStart][UserTalkStart]" & SendStr & "[UserTalkEnd][SendMatterEnd][MessageSendEnd]", Index)
                         End If
                         If SendDataResult = 2 Then
                             MsgBox("很抱歉,本次信息发送失败,如需要请重发", , "发送失败")
@@ -1633,7 +1618,7 @@ QuitUser:
         End If
         Try
             Dim MyNetWorktest As Ping = New Ping
-            If MyNetWorktest.Send(UsersInformationList(0).PortIP, 200).Status.ToString <> "Success" Then
+            If MyNetWorktest.Send(UsersInformationList(0).PortIP, 200).Status <> IPStatus.Success Then
                 NetTestError()
                 Exit Sub
             End If
