@@ -12,7 +12,7 @@ Public Class UserTcpClient
         Try
             Dim SendPingTest As New System.Net.NetworkInformation.Ping
             ' Connecting is tried only after a successful ping; otherwise nothing is read or sent.
-            If SendPingTest.Send(_UserFormation.PortIP).Status.ToString = "Success" Then
+            If SendPingTest.Send(_UserFormation.PortIP).Status = System.Net.NetworkInformation.IPStatus.Success Then
                 SendPing = True
             End If
         Catch ex As Exception
@@ -42,8 +42,7 @@ Public Class UserTcpClient
     Public Sub SendMessage(ByVal Message As String)
         Dim ClientBuffer() As Byte
         Dim UserChatClientStream As NetworkStream
-        Dim ex2 As Exception
-        Message = Message & Chr(10)
+        Message = Message & Chr(LF)
         Try
             SyncLock UserChatClient.GetStream
                 UserChatClientStream = UserChatClient.GetStream
@@ -53,55 +52,52 @@ Public Class UserTcpClient
             UserChatClientStream.Write(ClientBuffer, 0, ClientBuffer.Length)
             UserChatClientStream.Flush()
         Catch ex As Exception
-            ex2 = ex
         End Try
 
     End Sub
     Public Sub ReceiveMessage(ByVal ar As IAsyncResult)
-        Dim intCount As Integer
-        Dim Str As String
-        Dim intA As Integer
-        Dim pStr As Integer
+        Dim BytesRead As Integer
+        Dim ReceiveLine As String
+        Dim ScanIndex As Integer
+        Dim LineStart As Integer
         Dim ArrySaveData() As Object
-        Dim err2 As Exception
         Try
             SyncLock UserChatClient.GetStream
-                intCount = UserChatClient.GetStream.EndRead(ar)
+                BytesRead = UserChatClient.GetStream.EndRead(ar)
             End SyncLock
             ' Zero bytes means the peer closed; the connection is closed and, without BeginRead,
             ' receiving ends.
-            If intCount < 1 Then
+            If BytesRead < 1 Then
                 UserChatClient.Close()
                 Exit Sub
             End If
-            intA = 0
-            pStr = 0
+            ScanIndex = 0
+            LineStart = 0
             ' Scanning goes a UTF-16 character (two bytes) at a time and stops at a pair of zero
             ' bytes or at the end of the bytes read.
-            While intA + 1 < intCount AndAlso (UserChatClientData(intA) <> 0 Or UserChatClientData(intA + 1) <> 0)
-                If UserChatClientData(intA) = LF And UserChatClientData(intA + 1) = 0 Then
-                    Str = PartialStr + System.Text.Encoding.Unicode.GetString(UserChatClientData, pStr, intA - pStr) + vbCrLf
+            While ScanIndex + 1 < BytesRead AndAlso (UserChatClientData(ScanIndex) <> 0 Or UserChatClientData(ScanIndex + 1) <> 0)
+                If UserChatClientData(ScanIndex) = LF And UserChatClientData(ScanIndex + 1) = 0 Then
+                    ReceiveLine = PartialStr + System.Text.Encoding.Unicode.GetString(UserChatClientData, LineStart, ScanIndex - LineStart) + vbCrLf
                     PartialStr = ""
                     ReDim ArrySaveData(0 To 0)
-                    ArrySaveData(0) = Str
+                    ArrySaveData(0) = ReceiveLine
 
                     ' The read callback runs off the UI thread, so the line is marshalled to the
                     ' form; Invoke waits until UpdateHistory returns.
                     frmMain.Invoke(New delUpdateHistory(AddressOf UpdateHistory), ArrySaveData)
-                    pStr = intA + 2
+                    LineStart = ScanIndex + 2
                 End If
-                intA = intA + 2
+                ScanIndex = ScanIndex + 2
             End While
 
             ' Bytes after the last LF are kept for the next read.
-            If pStr < intA Then
-                PartialStr = PartialStr + System.Text.Encoding.Unicode.GetString(UserChatClientData, pStr, intA - pStr)
+            If LineStart < ScanIndex Then
+                PartialStr = PartialStr + System.Text.Encoding.Unicode.GetString(UserChatClientData, LineStart, ScanIndex - LineStart)
             End If
             ' Every read must start the next one; an exception above skips this and receiving
             ' stops.
             UserChatClient.GetStream.BeginRead(UserChatClientData, 0, UserChatClient.ReceiveBufferSize, AddressOf ReceiveMessage, Nothing)
         Catch ex As Exception
-            err2 = ex
         End Try
     End Sub
     Public Sub UpdateHistory(ByVal str As String)
