@@ -919,7 +919,7 @@ ContinueReceData:
             Dim TalkData As String
             Dim ByteDatas() As Byte
             Dim ByteDatastream As MemoryStream
-            Dim Binaries As UInt64
+            Dim ByteIndex As UInt64
             Dim RichChatTextBox As ChatRichTextBox
 
             IndexStart = MessageTalk.IndexOf("[UserReceiveStart]") + "[UserReceiveStart]".Length
@@ -942,9 +942,9 @@ ContinueReceData:
                         Length = IndexEnd - IndexStart
                         TalkData = MessageTalk.Substring(IndexStart, Length)
                         ByteDatas = System.Text.Encoding.Unicode.GetBytes(TalkData)
-                        For Binaries = 0 To ByteDatas.Length - 1
+                        For ByteIndex = 0 To ByteDatas.Length - 1
                             ByteDatas(IndexUserList) = ByteDatas(IndexUserList) Xor 168
-                        Next Binaries
+                        Next ByteIndex
                         If MessageTalk.Contains("[SendMessageAddOneBit]") Then
                             ReDim Preserve ByteDatas(ByteDatas.Length - 2)
                         End If
@@ -1504,11 +1504,11 @@ QuitUser:
                         SendFileUserClientList(FormIndex, Index).FilePath = FilePath
                         Dim FileSendStream As FileStream = New FileStream(FilePath, FileMode.Open, FileAccess.Read)
                         Dim SendStr As String = "[SendFileStart]" & FileSendStream.Length.ToString & "," & FormIndex & "," & FilePath & "[SendFileEnd]"
-                        Dim SendFileTo, SendFileFrom As String
+                        Dim SendFileFrom, SendFileTo As String
                         Try
-                            SendFileTo = UsersInformationList(0).Name & "," & UsersInformationList(0).PortIP
-                            SendFileFrom = UsersInformationList(Index).Name & "," & UsersInformationList(Index).PortIP
-                            ChatSendMessage("[MessageSendStart][UserSendStart]" & SendFileTo & "[UserSendEnd][UserReceiveStart]" & SendFileFrom & _
+                            SendFileFrom = UsersInformationList(0).Name & "," & UsersInformationList(0).PortIP
+                            SendFileTo = UsersInformationList(Index).Name & "," & UsersInformationList(Index).PortIP
+                            ChatSendMessage("[MessageSendStart][UserSendStart]" & SendFileFrom & "[UserSendEnd][UserReceiveStart]" & SendFileTo & _
                                             "[UserReceiveEnd][SendMatterStart]" & SendStr & "[SendMatterEnd][MessageSendEnd]", Index)
                             SendFileUserClientList(FormIndex, Index).FileSize = FileSendStream.Length
                             SendFileUserClientList(FormIndex, Index).FormTitle = UsersInformationList(Index).Name

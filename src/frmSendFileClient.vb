@@ -18,11 +18,11 @@ Public Class frmSendFileClient
     ''' responsive.
     ''' </summary>
     Public Sub Delay(ByVal i As Integer)
-        Dim s As Long = timeGetTime()
-        Dim num As Long
+        Dim TimeFirst As Long = timeGetTime()
+        Dim TimeNow As Long
 
-        Do While num < i
-            num = timeGetTime() - s
+        Do While TimeNow < i
+            TimeNow = timeGetTime() - TimeFirst
             System.Windows.Forms.Application.DoEvents()
         Loop
     End Sub
