@@ -147,7 +147,6 @@ Public Class frmSendFileClient
     Dim fs As FileStream
     Dim bytesToSend() As Byte
     Dim FileChunkReadFlag() As Boolean
-    Dim numBytesRead As ULong = 0
     Dim SendFirstStartUp As Boolean = False
     Private Sub FileChunkRead_Sub()
         Try
@@ -169,8 +168,7 @@ Public Class frmSendFileClient
                     ' branch. SendStart tests the same condition, so both threads agree on which
                     ' slot is last.
                     If fs.Length - FileLocation - MoveReadLocation > FileChunkSize Then
-                        ' numBytesRead is written here and compared on the UI thread in SendStart.
-                        numBytesRead += fs.Read(bytesToSend, MoveReadLocation, FileChunkSize)
+                        fs.Read(bytesToSend, MoveReadLocation, FileChunkSize)
                         FileChunkReadFlag(BufferCount) = True
                     Else
                         If BufferCount = 0 Then
@@ -190,7 +188,7 @@ Public Class frmSendFileClient
                         ' For a 25,000,000-byte file, slot 2 gets the last 5,000,000 bytes at
                         ' offset 20,000,000.
                         ReDim Preserve bytesToSend(CInt(fs.Length - FileLocation) - 1)
-                        numBytesRead += fs.Read(bytesToSend, MoveReadLocation, bytesToSend.Length - MoveReadLocation)
+                        fs.Read(bytesToSend, MoveReadLocation, bytesToSend.Length - MoveReadLocation)
                         FileChunkReadFlag(BufferCount) = True
                         Exit Sub
                     End If
